@@ -1,0 +1,97 @@
+Namespace AlmeLia
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.42"), _
+     System.SerializableAttribute(), _
+     System.Diagnostics.DebuggerStepThroughAttribute(), _
+     System.ComponentModel.DesignerCategoryAttribute("code"), _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True), _
+     System.Xml.Serialization.XmlRootAttribute([Namespace]:="", IsNullable:=False)> _
+    Partial Public Class CrawlerAgentRecord
+
+        Private crawlerAgentRecordDataField() As CrawlerAgentRecordCrawlerAgentRecordData
+
+        Private versionField As String
+
+        Private creationDateField As Date
+
+        Private creationDateFieldSpecified As Boolean
+
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute("CrawlerAgentRecordData")> _
+        Public Property CrawlerAgentRecordData() As CrawlerAgentRecordCrawlerAgentRecordData()
+            Get
+                Return Me.crawlerAgentRecordDataField
+            End Get
+            Set(ByVal value As CrawlerAgentRecordCrawlerAgentRecordData())
+                Me.crawlerAgentRecordDataField = value
+            End Set
+        End Property
+
+        '''<remarks/>
+        <System.Xml.Serialization.XmlAttributeAttribute()> _
+        Public Property Version() As String
+            Get
+                Return Me.versionField
+            End Get
+            Set(ByVal value As String)
+                Me.versionField = value
+            End Set
+        End Property
+
+        '''<remarks/>
+        <System.Xml.Serialization.XmlAttributeAttribute(DataType:="date")> _
+        Public Property CreationDate() As Date
+            Get
+                Return Me.creationDateField
+            End Get
+            Set(ByVal value As Date)
+                Me.creationDateField = value
+            End Set
+        End Property
+
+        '''<remarks/>
+        <System.Xml.Serialization.XmlIgnoreAttribute()> _
+        Public Property CreationDateSpecified() As Boolean
+            Get
+                Return Me.creationDateFieldSpecified
+            End Get
+            Set(ByVal value As Boolean)
+                Me.creationDateFieldSpecified = value
+            End Set
+        End Property
+    End Class
+
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.42"), _
+     System.SerializableAttribute(), _
+     System.Diagnostics.DebuggerStepThroughAttribute(), _
+     System.ComponentModel.DesignerCategoryAttribute("code"), _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True)> _
+    Partial Public Class CrawlerAgentRecordCrawlerAgentRecordData
+
+        Private agentNameField As String
+
+        Private source_IPAddressField As String
+
+        '''<remarks/>
+        Public Property AgentName() As String
+            Get
+                Return Me.agentNameField
+            End Get
+            Set(ByVal value As String)
+                Me.agentNameField = value
+            End Set
+        End Property
+
+        '''<remarks/>
+        Public Property Source_IPAddress() As String
+            Get
+                Return Me.source_IPAddressField
+            End Get
+            Set(ByVal value As String)
+                Me.source_IPAddressField = value
+            End Set
+        End Property
+    End Class
+
+
+End Namespace

@@ -1,0 +1,145 @@
+Namespace AlmeLia
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.42"), _
+     System.SerializableAttribute(), _
+     System.Diagnostics.DebuggerStepThroughAttribute(), _
+     System.ComponentModel.DesignerCategoryAttribute("code"), _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True), _
+     System.Xml.Serialization.XmlRootAttribute([Namespace]:="", IsNullable:=False)> _
+    Partial Public Class IXROZA_BackLink
+
+        Private backLink_RecordField() As IXROZA_BackLinkBackLink_Record
+
+        Private versionField As String
+
+        Private creationDateField As String
+
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute("BackLink_Record")> _
+        Public Property BackLink_Record() As IXROZA_BackLinkBackLink_Record()
+            Get
+                Return Me.backLink_RecordField
+            End Get
+            Set(ByVal value As IXROZA_BackLinkBackLink_Record())
+                Me.backLink_RecordField = value
+            End Set
+        End Property
+
+        '''<remarks/>
+        <System.Xml.Serialization.XmlAttributeAttribute()> _
+        Public Property Version() As String
+            Get
+                Return Me.versionField
+            End Get
+            Set(ByVal value As String)
+                Me.versionField = value
+            End Set
+        End Property
+
+        '''<remarks/>
+        <System.Xml.Serialization.XmlAttributeAttribute()> _
+        Public Property CreationDate() As String
+            Get
+                Return Me.creationDateField
+            End Get
+            Set(ByVal value As String)
+                Me.creationDateField = value
+            End Set
+        End Property
+    End Class
+
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.42"), _
+     System.SerializableAttribute(), _
+     System.Diagnostics.DebuggerStepThroughAttribute(), _
+     System.ComponentModel.DesignerCategoryAttribute("code"), _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True)> _
+    Partial Public Class IXROZA_BackLinkBackLink_Record
+
+        Private backLink_WebsiteField As String
+
+        Private campaignField As String
+
+        Private uRL_ReferrerField As String
+
+        Private landingPageField As String
+
+        Private dateLandedField As Date
+
+        Private timeLandedField As Date
+
+        Private iPAddressField As String
+
+        '''<remarks/>
+        Public Property BackLink_Website() As String
+            Get
+                Return Me.backLink_WebsiteField
+            End Get
+            Set(ByVal value As String)
+                Me.backLink_WebsiteField = value
+            End Set
+        End Property
+
+        '''<remarks/>
+        Public Property Campaign() As String
+            Get
+                Return Me.campaignField
+            End Get
+            Set(ByVal value As String)
+                Me.campaignField = value
+            End Set
+        End Property
+
+        '''<remarks/>
+        Public Property URL_Referrer() As String
+            Get
+                Return Me.uRL_ReferrerField
+            End Get
+            Set(ByVal value As String)
+                Me.uRL_ReferrerField = value
+            End Set
+        End Property
+
+        '''<remarks/>
+        Public Property LandingPage() As String
+            Get
+                Return Me.landingPageField
+            End Get
+            Set(ByVal value As String)
+                Me.landingPageField = value
+            End Set
+        End Property
+
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(DataType:="date")> _
+        Public Property DateLanded() As Date
+            Get
+                Return Me.dateLandedField
+            End Get
+            Set(ByVal value As Date)
+                Me.dateLandedField = value
+            End Set
+        End Property
+
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(DataType:="time")> _
+        Public Property TimeLanded() As Date
+            Get
+                Return Me.timeLandedField
+            End Get
+            Set(ByVal value As Date)
+                Me.timeLandedField = value
+            End Set
+        End Property
+
+        '''<remarks/>
+        Public Property IPAddress() As String
+            Get
+                Return Me.iPAddressField
+            End Get
+            Set(ByVal value As String)
+                Me.iPAddressField = value
+            End Set
+        End Property
+    End Class
+
+End Namespace
