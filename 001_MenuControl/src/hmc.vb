@@ -381,7 +381,7 @@ Public Class hmc
                     End If
 
                     'navigate to the top level menu items, and get their group item value
-                    Dim MenuItem_Collection As hmc_Group_CollectionEditor
+                    Dim MenuItem_Collection As Group_CollectionEditor
                     With hmc_VMenuItem_Collection
                         MenuItem_Collection = .Item(MenuItem_Index).Horizontal_GroupItems
                     End With
@@ -560,7 +560,7 @@ Public Class hmc
             ' container. They therefore render as siblings after the menu table, not inside the
             ' item cells.
             For MenuItem_Index = 0 To MenuItem_Count - 1
-                Dim MenuItem_Collection As hmc_Group_CollectionEditor
+                Dim MenuItem_Collection As Group_CollectionEditor
                 With hmc_VMenuItem_Collection
                     MenuItem_Collection = .Item(MenuItem_Index).Horizontal_GroupItems
                 End With
@@ -970,7 +970,7 @@ Public Class hmc
                     End If
 
                     'navigate to the top level menu items, and get their group item value
-                    Dim MenuItem_Collection As hmc_Group_CollectionEditor
+                    Dim MenuItem_Collection As Group_CollectionEditor
                     With hmc_VMenuItem_Collection
                         MenuItem_Collection = .Item(MenuItem_Index).Horizontal_GroupItems
                     End With

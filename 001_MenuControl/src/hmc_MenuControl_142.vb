@@ -196,7 +196,7 @@ Public Class hmc_MenuControl_142
             Dim rollOver_ImageUrl As String
             Dim rollOver_FontColor As String
             Dim rollOver_BackgroundColor As String
-            Dim group_items As hmc_Group_CollectionEditor
+            Dim group_items As Group_CollectionEditor
 
             Dim group_PanelCss As String = Nothing
             Dim group_PanelHeight As Integer = Nothing
@@ -337,17 +337,17 @@ Public Class hmc_MenuControl_142
                     Dim new_URLtarget As String = Nothing
                     ' Unknown targets and the Self_depreciated option both give "_self".
                     Select Case URLTarget
-                        Case _hmc_urltarget_options.Self
+                        Case MenuControl.hmc_MenuItems._MenuItem_URLTarget.None
                             new_URLtarget = "_self"
-                        Case _hmc_urltarget_options.Blank
+                        Case MenuControl.hmc_MenuItems._MenuItem_URLTarget._blank
                             new_URLtarget = "_blank"
-                        Case _hmc_urltarget_options.Parent
+                        Case MenuControl.hmc_MenuItems._MenuItem_URLTarget._parent
                             new_URLtarget = "_parent"
-                        Case _hmc_urltarget_options.Search
+                        Case MenuControl.hmc_MenuItems._MenuItem_URLTarget._search
                             new_URLtarget = "_search"
-                        Case _hmc_urltarget_options.Self_depreciated
+                        Case MenuControl.hmc_MenuItems._MenuItem_URLTarget._self
                             new_URLtarget = "_self"
-                        Case _hmc_urltarget_options.Top
+                        Case MenuControl.hmc_MenuItems._MenuItem_URLTarget._top
                             new_URLtarget = "_top"
                         Case Else
                             new_URLtarget = "_self"
@@ -356,13 +356,13 @@ Public Class hmc_MenuControl_142
                     Dim new_TextAlignment As String = Nothing
                     ' Top-level items fall back to left. Group items fall back to center.
                     Select Case text_Alignment
-                        Case _hmc_text_Alignment_Options.Left
+                        Case MenuControl.hmc_MenuItems._MenuItem_TextAlignment.Left
                             new_TextAlignment = "left"
-                        Case _hmc_text_Alignment_Options.Center
+                        Case MenuControl.hmc_MenuItems._MenuItem_TextAlignment.Center
                             new_TextAlignment = "center"
-                        Case _hmc_text_Alignment_Options.Right
+                        Case MenuControl.hmc_MenuItems._MenuItem_TextAlignment.Right
                             new_TextAlignment = "right"
-                        Case _hmc_text_Alignment_Options.NotSet
+                        Case MenuControl.hmc_MenuItems._MenuItem_TextAlignment.NotSet
                             new_TextAlignment = "left"
                         Case Else
                             new_TextAlignment = "left"
@@ -392,7 +392,7 @@ Public Class hmc_MenuControl_142
                     ' buttonStyle is a string compared against the option values. A value that
                     ' matches no case leaves the cell added above empty.
                     Select Case buttonStyle
-                        Case _hmc_buttonStyle_Options.Text
+                        Case MenuControl.hmc_MenuItems._MenuItem_ButtonType.TextButton
                             If ishyperlink_To = False Then
                                 Dim menuLabel As New Label
                                 With menuLabel
@@ -440,7 +440,7 @@ Public Class hmc_MenuControl_142
                                 End With
                                 menuCell.Controls.Add(menuLink)
                             End If
-                        Case _hmc_buttonStyle_Options.CssStyles
+                        Case MenuControl.hmc_MenuItems._MenuItem_ButtonType.TextButton_RollOver
                             If ishyperlink_To = False Then
                                 Dim menuLabel As New Label
                                 With menuLabel
@@ -486,7 +486,7 @@ Public Class hmc_MenuControl_142
                                 End With
                                 menuCell.Controls.Add(menuLink)
                             End If
-                        Case _hmc_buttonStyle_Options.Image
+                        Case MenuControl.hmc_MenuItems._MenuItem_ButtonType.ImageButton
                             If ishyperlink_To = False Then
                                 Dim menuImage As New Image
                                 With menuImage
@@ -518,7 +518,7 @@ Public Class hmc_MenuControl_142
                                 End With
                                 menuCell.Controls.Add(menuLink)
                             End If
-                        Case _hmc_buttonStyle_Options.imageRollOver
+                        Case MenuControl.hmc_MenuItems._MenuItem_ButtonType.RollOver_ImageButton
                             If ishyperlink_To = False Then
                                 Dim rollOver As New Image
                                 With rollOver
@@ -725,13 +725,13 @@ Public Class hmc_MenuControl_142
                             ' Group items fall back to center, whereas top-level items fall back
                             ' to left.
                             Select Case group_item_Text_Alignment
-                                Case _hmc_text_Alignment_Options.Left
+                                Case GroupMenuItems._Group_TextAlignment.Left
                                     group_item_new_TextAlign = "left"
-                                Case _hmc_text_Alignment_Options.Center
+                                Case GroupMenuItems._Group_TextAlignment.Center
                                     group_item_new_TextAlign = "center"
-                                Case _hmc_text_Alignment_Options.Right
+                                Case GroupMenuItems._Group_TextAlignment.Right
                                     group_item_new_TextAlign = "right"
-                                Case _hmc_text_Alignment_Options.NotSet
+                                Case GroupMenuItems._Group_TextAlignment.NotSet
                                     group_item_new_TextAlign = "center"
                                 Case Else
                                     group_item_new_TextAlign = "center"
@@ -739,17 +739,17 @@ Public Class hmc_MenuControl_142
 
                             Dim groupItem_URLTarget As String = Nothing
                             Select Case group_item_URLTarget
-                                Case _hmc_urltarget_options.Self
+                                Case GroupMenuItems._Group_URLTarget.None
                                     groupItem_URLTarget = "_self"
-                                Case _hmc_urltarget_options.Blank
+                                Case GroupMenuItems._Group_URLTarget._blank
                                     groupItem_URLTarget = "_blank"
-                                Case _hmc_urltarget_options.Parent
+                                Case GroupMenuItems._Group_URLTarget._parent
                                     groupItem_URLTarget = "_parent"
-                                Case _hmc_urltarget_options.Search
+                                Case GroupMenuItems._Group_URLTarget._search
                                     groupItem_URLTarget = "_search"
-                                Case _hmc_urltarget_options.Self_depreciated
+                                Case GroupMenuItems._Group_URLTarget._self
                                     groupItem_URLTarget = "_self"
-                                Case _hmc_urltarget_options.Top
+                                Case GroupMenuItems._Group_URLTarget._top
                                     groupItem_URLTarget = "_top"
                                 Case Else
                                     groupItem_URLTarget = "_self"
@@ -923,7 +923,7 @@ Public Class hmc_MenuControl_142
         Dim rollOver_ImageUrl As String
         Dim rollOver_FontColor As String
         Dim rollOver_BackgroundColor As String
-        Dim group_items As hmc_Group_CollectionEditor
+        Dim group_items As Group_CollectionEditor
 
         Dim group_PanelCss As String = Nothing
         Dim group_PanelHeight As Integer = Nothing
@@ -1048,17 +1048,17 @@ Public Class hmc_MenuControl_142
 
                 Dim new_URLtarget As String = Nothing
                 Select Case URLTarget
-                    Case _hmc_urltarget_options.Self
+                    Case MenuControl.hmc_MenuItems._MenuItem_URLTarget.None
                         new_URLtarget = "_self"
-                    Case _hmc_urltarget_options.Blank
+                    Case MenuControl.hmc_MenuItems._MenuItem_URLTarget._blank
                         new_URLtarget = "_blank"
-                    Case _hmc_urltarget_options.Parent
+                    Case MenuControl.hmc_MenuItems._MenuItem_URLTarget._parent
                         new_URLtarget = "_parent"
-                    Case _hmc_urltarget_options.Search
+                    Case MenuControl.hmc_MenuItems._MenuItem_URLTarget._search
                         new_URLtarget = "_search"
-                    Case _hmc_urltarget_options.Self_depreciated
+                    Case MenuControl.hmc_MenuItems._MenuItem_URLTarget._self
                         new_URLtarget = "_self"
-                    Case _hmc_urltarget_options.Top
+                    Case MenuControl.hmc_MenuItems._MenuItem_URLTarget._top
                         new_URLtarget = "_top"
                     Case Else
                         new_URLtarget = "_self"
@@ -1066,13 +1066,13 @@ Public Class hmc_MenuControl_142
 
                 Dim new_TextAlignment As String = Nothing
                 Select Case text_Alignment
-                    Case _hmc_text_Alignment_Options.Left
+                    Case MenuControl.hmc_MenuItems._MenuItem_TextAlignment.Left
                         new_TextAlignment = "left"
-                    Case _hmc_text_Alignment_Options.Center
+                    Case MenuControl.hmc_MenuItems._MenuItem_TextAlignment.Center
                         new_TextAlignment = "center"
-                    Case _hmc_text_Alignment_Options.Right
+                    Case MenuControl.hmc_MenuItems._MenuItem_TextAlignment.Right
                         new_TextAlignment = "right"
-                    Case _hmc_text_Alignment_Options.NotSet
+                    Case MenuControl.hmc_MenuItems._MenuItem_TextAlignment.NotSet
                         new_TextAlignment = "left"
                     Case Else
                         new_TextAlignment = "left"
@@ -1101,7 +1101,7 @@ Public Class hmc_MenuControl_142
                 menuRow.Controls.Add(menuCell)
 
                 Select Case buttonStyle
-                    Case _hmc_buttonStyle_Options.Text
+                    Case MenuControl.hmc_MenuItems._MenuItem_ButtonType.TextButton
                         If ishyperlink_To = False Then
                             Dim menuLabel As New Label
                             With menuLabel
@@ -1141,7 +1141,7 @@ Public Class hmc_MenuControl_142
                             End With
                             menuCell.Controls.Add(menuLink)
                         End If
-                    Case _hmc_buttonStyle_Options.CssStyles
+                    Case MenuControl.hmc_MenuItems._MenuItem_ButtonType.TextButton_RollOver
                         If ishyperlink_To = False Then
                             Dim menuLabel As New Label
                             With menuLabel
@@ -1182,7 +1182,7 @@ Public Class hmc_MenuControl_142
 
                             menuCell.Controls.Add(menuLink)
                         End If
-                    Case _hmc_buttonStyle_Options.Image
+                    Case MenuControl.hmc_MenuItems._MenuItem_ButtonType.ImageButton
                         If ishyperlink_To = False Then
                             Dim menuImage As New Image
                             With menuImage
@@ -1214,7 +1214,7 @@ Public Class hmc_MenuControl_142
                             End With
                             menuCell.Controls.Add(menuLink)
                         End If
-                    Case _hmc_buttonStyle_Options.imageRollOver
+                    Case MenuControl.hmc_MenuItems._MenuItem_ButtonType.RollOver_ImageButton
                         If ishyperlink_To = False Then
                             Dim rollOver As New Image
                             With rollOver
@@ -1374,13 +1374,13 @@ Public Class hmc_MenuControl_142
 
                         Dim group_item_new_TextAlign As String = Nothing
                         Select Case group_item_Text_Alignment
-                            Case _hmc_text_Alignment_Options.Left
+                            Case GroupMenuItems._Group_TextAlignment.Left
                                 group_item_new_TextAlign = "left"
-                            Case _hmc_text_Alignment_Options.Center
+                            Case GroupMenuItems._Group_TextAlignment.Center
                                 group_item_new_TextAlign = "center"
-                            Case _hmc_text_Alignment_Options.Right
+                            Case GroupMenuItems._Group_TextAlignment.Right
                                 group_item_new_TextAlign = "right"
-                            Case _hmc_text_Alignment_Options.NotSet
+                            Case GroupMenuItems._Group_TextAlignment.NotSet
                                 group_item_new_TextAlign = "center"
                             Case Else
                                 group_item_new_TextAlign = "center"
@@ -1388,17 +1388,17 @@ Public Class hmc_MenuControl_142
 
                         Dim groupItem_URLTarget As String = Nothing
                         Select Case group_item_URLTarget
-                            Case _hmc_urltarget_options.Self
+                            Case GroupMenuItems._Group_URLTarget.None
                                 groupItem_URLTarget = "_self"
-                            Case _hmc_urltarget_options.Blank
+                            Case GroupMenuItems._Group_URLTarget._blank
                                 groupItem_URLTarget = "_blank"
-                            Case _hmc_urltarget_options.Parent
+                            Case GroupMenuItems._Group_URLTarget._parent
                                 groupItem_URLTarget = "_parent"
-                            Case _hmc_urltarget_options.Search
+                            Case GroupMenuItems._Group_URLTarget._search
                                 groupItem_URLTarget = "_search"
-                            Case _hmc_urltarget_options.Self_depreciated
+                            Case GroupMenuItems._Group_URLTarget._self
                                 groupItem_URLTarget = "_self"
-                            Case _hmc_urltarget_options.Top
+                            Case GroupMenuItems._Group_URLTarget._top
                                 groupItem_URLTarget = "_top"
                             Case Else
                                 groupItem_URLTarget = "_self"

@@ -12,7 +12,7 @@ Public Class hmc_MenuItems
     ''' Created once with the item and never replaced. Horizontal_GroupItems returns this same
     ''' instance, so sub-entries are added to it rather than assigned.
     ''' </summary>
-    Private hmc_GroupMenuItems As New hmc_Group_CollectionEditor
+    Private hmc_GroupMenuItems As New Group_CollectionEditor
 
     Private _MenuItem_Name As String
     Private _MenuItem_Value As String
@@ -358,7 +358,7 @@ Public Class hmc_MenuItems
     <Category("MenuItems_Group"), _
         RefreshProperties(RefreshProperties.Repaint), Bindable(True), Description("Enter and program your menu items here, to be displayed by the menu control"), _
        DefaultValue(""), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible), PersistenceMode(PersistenceMode.InnerProperty)> _
-     Public ReadOnly Property Horizontal_GroupItems() As hmc_Group_CollectionEditor
+     Public ReadOnly Property Horizontal_GroupItems() As Group_CollectionEditor
         Get
             Return hmc_GroupMenuItems
         End Get

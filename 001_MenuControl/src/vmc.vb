@@ -341,17 +341,17 @@ Public Class vmc
                 ' Convert the Enumerator ( Int32 ) to the correct Column Position value
                 Dim strTmenuItemTargetValue As String = Nothing
                 Select Case strMenuItem_URL_Target
-                    Case MenuItem._MenuItem_URL_Target.Self
+                    Case MenuItems._MenuItem_URLTarget.None
                         strTmenuItemTargetValue = "_self"
-                    Case MenuItem._MenuItem_URL_Target.Blank
+                    Case MenuItems._MenuItem_URLTarget._blank
                         strTmenuItemTargetValue = "_blank"
-                    Case MenuItem._MenuItem_URL_Target.Parent
+                    Case MenuItems._MenuItem_URLTarget._parent
                         strTmenuItemTargetValue = "_parent"
-                    Case MenuItem._MenuItem_URL_Target.Search
+                    Case MenuItems._MenuItem_URLTarget._search
                         strTmenuItemTargetValue = "_search"
-                    Case MenuItem._MenuItem_URL_Target.Window_Self
+                    Case MenuItems._MenuItem_URLTarget._self
                         strTmenuItemTargetValue = "_self"
-                    Case MenuItem._MenuItem_URL_Target.Top
+                    Case MenuItems._MenuItem_URLTarget._top
                         strTmenuItemTargetValue = "_top"
                     Case Else
                         strTmenuItemTargetValue = "_self"
@@ -361,13 +361,13 @@ Public Class vmc
                 ' Convert the Enumerator ( Int32 ) to the correct Column Position value
                 Dim strTextHorizontalAlignment As String = Nothing
                 Select Case strMenuItem_Text_Alignment
-                    Case MenuItem._MenuItem_Align.Left
+                    Case MenuItems._MenuItem_TextAlignment.Left
                         strTextHorizontalAlignment = "left"
-                    Case MenuItem._MenuItem_Align.Center
+                    Case MenuItems._MenuItem_TextAlignment.Center
                         strTextHorizontalAlignment = "center"
-                    Case MenuItem._MenuItem_Align.Right
+                    Case MenuItems._MenuItem_TextAlignment.Right
                         strTextHorizontalAlignment = "right"
-                    Case MenuItem._MenuItem_Align.NotSet
+                    Case MenuItems._MenuItem_TextAlignment.NotSet
                         strTextHorizontalAlignment = "left"
                     Case Else
                         strTextHorizontalAlignment = "left"
@@ -633,17 +633,17 @@ Public Class vmc
 
                         ' Convert the Enumerator ( Int32 ) to the correct Column Position value
                         Select Case strGroupItem_URL_Target
-                            Case Group._Group_URL_Target.Self
+                            Case GroupMenuItems._Group_URLTarget.None
                                 strGroupItem_URL_Target = "_self"
-                            Case Group._Group_URL_Target.Blank
+                            Case GroupMenuItems._Group_URLTarget._blank
                                 strGroupItem_URL_Target = "_blank"
-                            Case Group._Group_URL_Target.Parent
+                            Case GroupMenuItems._Group_URLTarget._parent
                                 strGroupItem_URL_Target = "_parent"
-                            Case Group._Group_URL_Target.Search
+                            Case GroupMenuItems._Group_URLTarget._search
                                 strGroupItem_URL_Target = "_search"
-                            Case Group._Group_URL_Target.Window_Self
+                            Case GroupMenuItems._Group_URLTarget._self
                                 strGroupItem_URL_Target = "_self"
-                            Case Group._Group_URL_Target.Top
+                            Case GroupMenuItems._Group_URLTarget._top
                                 strGroupItem_URL_Target = "_top"
                             Case Else
                                 strGroupItem_URL_Target = "_self"
@@ -651,13 +651,13 @@ Public Class vmc
 
                         ' Convert the Enumerator ( Int32 ) to the correct Column Position value
                         Select Case strGroupItem_Text_Alignment
-                            Case Group._Group_Align.Left
+                            Case GroupMenuItems._Group_TextAlignment.Left
                                 strGroupItem_Text_Alignment = "left"
-                            Case Group._Group_Align.Center
+                            Case GroupMenuItems._Group_TextAlignment.Center
                                 strGroupItem_Text_Alignment = "center"
-                            Case Group._Group_Align.Right
+                            Case GroupMenuItems._Group_TextAlignment.Right
                                 strGroupItem_Text_Alignment = "right"
-                            Case Group._Group_Align.NotSet
+                            Case GroupMenuItems._Group_TextAlignment.NotSet
                                 strGroupItem_Text_Alignment = "left"
                             Case Else
                                 strGroupItem_Text_Alignment = "left"
@@ -962,17 +962,17 @@ Public Class vmc
             ' Convert the Enumerator ( Int32 ) to the correct Column Position value
             Dim strTmenuItemTargetValue As String = Nothing
             Select Case strMenuItem_URL_Target
-                Case MenuItem._MenuItem_URL_TARGET.Self
+                Case MenuItems._MenuItem_URLTarget.None
                     strTmenuItemTargetValue = "_self"
-                Case MenuItem._MenuItem_URL_TARGET.Blank
+                Case MenuItems._MenuItem_URLTarget._blank
                     strTmenuItemTargetValue = "_blank"
-                Case MenuItem._MenuItem_URL_TARGET.Parent
+                Case MenuItems._MenuItem_URLTarget._parent
                     strTmenuItemTargetValue = "_parent"
-                Case MenuItem._MenuItem_URL_TARGET.Search
+                Case MenuItems._MenuItem_URLTarget._search
                     strTmenuItemTargetValue = "_search"
-                Case MenuItem._MenuItem_URL_TARGET.Window_Self
+                Case MenuItems._MenuItem_URLTarget._self
                     strTmenuItemTargetValue = "_self"
-                Case MenuItem._MenuItem_URL_TARGET.Top
+                Case MenuItems._MenuItem_URLTarget._top
                     strTmenuItemTargetValue = "_top"
                 Case Else
                     strTmenuItemTargetValue = "_self"
@@ -982,13 +982,13 @@ Public Class vmc
             ' Convert the Enumerator ( Int32 ) to the correct Column Position value
             Dim strMenutextHorizontalAlignment As String = Nothing
             Select Case strMenuItem_Text_Alignment
-                Case MenuItem._MenuItem_ALIGN.Left
+                Case MenuItems._MenuItem_TextAlignment.Left
                     strMenutextHorizontalAlignment = "left"
-                Case MenuItem._MenuItem_ALIGN.Center
+                Case MenuItems._MenuItem_TextAlignment.Center
                     strMenutextHorizontalAlignment = "center"
-                Case MenuItem._MenuItem_ALIGN.Right
+                Case MenuItems._MenuItem_TextAlignment.Right
                     strMenutextHorizontalAlignment = "right"
-                Case MenuItem._MenuItem_ALIGN.NotSet
+                Case MenuItems._MenuItem_TextAlignment.NotSet
                     strMenutextHorizontalAlignment = "left"
                 Case Else
                     strMenutextHorizontalAlignment = "left"

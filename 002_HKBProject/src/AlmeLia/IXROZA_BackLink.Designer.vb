@@ -5,9 +5,9 @@ Namespace AlmeLia
      System.ComponentModel.DesignerCategoryAttribute("code"), _
      System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True), _
      System.Xml.Serialization.XmlRootAttribute([Namespace]:="", IsNullable:=False)> _
-    Partial Public Class IXROZA_BackLink
+    Partial Public Class HKB_BackLink
 
-        Private backLink_RecordField() As IXROZA_BackLinkBackLink_Record
+        Private backLink_RecordField() As HKB_BackLinkBackLink_Record
 
         Private versionField As String
 
@@ -15,11 +15,11 @@ Namespace AlmeLia
 
         '''<remarks/>
         <System.Xml.Serialization.XmlElementAttribute("BackLink_Record")> _
-        Public Property BackLink_Record() As IXROZA_BackLinkBackLink_Record()
+        Public Property BackLink_Record() As HKB_BackLinkBackLink_Record()
             Get
                 Return Me.backLink_RecordField
             End Get
-            Set(ByVal value As IXROZA_BackLinkBackLink_Record())
+            Set(ByVal value As HKB_BackLinkBackLink_Record())
                 Me.backLink_RecordField = value
             End Set
         End Property
@@ -53,7 +53,7 @@ Namespace AlmeLia
      System.Diagnostics.DebuggerStepThroughAttribute(), _
      System.ComponentModel.DesignerCategoryAttribute("code"), _
      System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True)> _
-    Partial Public Class IXROZA_BackLinkBackLink_Record
+    Partial Public Class HKB_BackLinkBackLink_Record
 
         Private backLink_WebsiteField As String
 

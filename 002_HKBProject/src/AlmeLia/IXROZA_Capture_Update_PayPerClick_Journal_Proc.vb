@@ -30,7 +30,7 @@ Public Class IXROZA_Capture_Update_PayPerClick_Journal_Proc
         ' carry these values over.
         Dim a_IXROZA_Capture_Update_PayPerClick_Journal_Proc As New IXROZA_Capture_Update_PayPerClick_Journal_Proc
 
-        a_IXROZA_Capture_Update_PayPerClick_Journal_Proc.m_PayPerClick_Path = System.Web.HttpContext.Current.Server.MapPath("~/App_Data/IXROZA/PayPerClick.xml")
+        a_IXROZA_Capture_Update_PayPerClick_Journal_Proc.m_PayPerClick_Path = System.Web.HttpContext.Current.Server.MapPath("~/App_Data/HKB/PayPerClick.xml")
         a_IXROZA_Capture_Update_PayPerClick_Journal_Proc.m_ErrorLog_Path = System.Web.HttpContext.Current.Server.MapPath("~/cyneVik/IXROZA/logs/ixroza_Capture_Class.txt")
 
         a_IXROZA_Capture_Update_PayPerClick_Journal_Proc.m_SearchEngine_Brand = p_SearchEngine_Brand
@@ -64,7 +64,7 @@ Public Class IXROZA_Capture_Update_PayPerClick_Journal_Proc
             ' 3. Add New Node
             ' 4. Serialize back to XML
             Dim xSerializer As XmlSerializer = Nothing
-            xSerializer = New XmlSerializer(GetType(IXROZA_PayPerClick))
+            xSerializer = New XmlSerializer(GetType(HKB_PayPerClick))
 
             'EVENT HANDLERS USED FOR DEBUG PURPOSES
             AddHandler xSerializer.UnknownNode, AddressOf serializer_UnknownNode
@@ -73,8 +73,8 @@ Public Class IXROZA_Capture_Update_PayPerClick_Journal_Proc
 
             xStreamReader = New StreamReader(m_PayPerClick_Path)
 
-            Dim IXROZA_PayPerClick As New IXROZA_PayPerClick
-            IXROZA_PayPerClick = DirectCast(xSerializer.Deserialize(xStreamReader), IXROZA_PayPerClick)
+            Dim HKB_PayPerClick As New HKB_PayPerClick
+            HKB_PayPerClick = DirectCast(xSerializer.Deserialize(xStreamReader), HKB_PayPerClick)
 
             If Not (xStreamReader Is Nothing) Then
                 ' The reader must be closed before the same path is opened for writing below, or
@@ -85,16 +85,16 @@ Public Class IXROZA_Capture_Update_PayPerClick_Journal_Proc
             Dim intArraySize As Integer = 0
             Dim intLastRecord As Integer = 0
 
-            Dim arrayLocal_IXROZA_PayPerClick_PayPerClick_Record() As IXROZA_PayPerClickPayPerClick_Record = Nothing
+            Dim arrayLocal_IXROZA_PayPerClick_PayPerClick_Record() As HKB_PayPerClickPayPerClick_Record = Nothing
 
-            arrayLocal_IXROZA_PayPerClick_PayPerClick_Record = IXROZA_PayPerClick.PayPerClick_Record
+            arrayLocal_IXROZA_PayPerClick_PayPerClick_Record = HKB_PayPerClick.PayPerClick_Record
             intArraySize = arrayLocal_IXROZA_PayPerClick_PayPerClick_Record.GetLength(0)
             ' The array grows by one slot for the new record. For example, 5 records become 6, and
             ' the new one goes at index 5.
-            Array.Resize(Of IXROZA_PayPerClickPayPerClick_Record)(arrayLocal_IXROZA_PayPerClick_PayPerClick_Record, intArraySize + 1)
+            Array.Resize(Of HKB_PayPerClickPayPerClick_Record)(arrayLocal_IXROZA_PayPerClick_PayPerClick_Record, intArraySize + 1)
 
             intLastRecord = arrayLocal_IXROZA_PayPerClick_PayPerClick_Record.GetLength(0)
-            arrayLocal_IXROZA_PayPerClick_PayPerClick_Record(intLastRecord - 1) = New IXROZA_PayPerClickPayPerClick_Record
+            arrayLocal_IXROZA_PayPerClick_PayPerClick_Record(intLastRecord - 1) = New HKB_PayPerClickPayPerClick_Record
 
             arrayLocal_IXROZA_PayPerClick_PayPerClick_Record(intLastRecord - 1).SearchEngine = m_SearchEngine_Brand
             arrayLocal_IXROZA_PayPerClick_PayPerClick_Record(intLastRecord - 1).Campaign = m_Campaign
@@ -105,18 +105,18 @@ Public Class IXROZA_Capture_Update_PayPerClick_Journal_Proc
             arrayLocal_IXROZA_PayPerClick_PayPerClick_Record(intLastRecord - 1).TimeLanded = Date.Now.ToString("HH:mm:ss")
             arrayLocal_IXROZA_PayPerClick_PayPerClick_Record(intLastRecord - 1).IPAddress = m_Source_IPAddress
 
-            IXROZA_PayPerClick.PayPerClick_Record = arrayLocal_IXROZA_PayPerClick_PayPerClick_Record
+            HKB_PayPerClick.PayPerClick_Record = arrayLocal_IXROZA_PayPerClick_PayPerClick_Record
 
             'END - SIZE ARRAY AND ADD NEW RECORD---------------------------------
 
             Dim xSerializerWrite As XmlSerializer = Nothing
-            xSerializerWrite = New XmlSerializer(GetType(IXROZA_PayPerClick))
+            xSerializerWrite = New XmlSerializer(GetType(HKB_PayPerClick))
 
             ' This overwrites the file, so the whole journal is rewritten on every click, holding
             ' the old records plus the new one.
             xStreamWriter = New StreamWriter(m_PayPerClick_Path)
 
-            xSerializerWrite.Serialize(xStreamWriter, IXROZA_PayPerClick)
+            xSerializerWrite.Serialize(xStreamWriter, HKB_PayPerClick)
 
             If (xStreamReader IsNot Nothing) Then xStreamReader.Dispose()
             If (xStreamReader IsNot Nothing) Then xStreamReader = Nothing

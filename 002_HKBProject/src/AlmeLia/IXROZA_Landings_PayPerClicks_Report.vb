@@ -20,27 +20,27 @@ Public Class IXROZA_Landings_PayPerClicks_Report
 
         Dim ReportCount As Integer = 0
         Dim _FileName As String
-        Dim clsIXROZA_PayPerClick As IXROZA_PayPerClick
+        Dim clsIXROZA_PayPerClick As HKB_PayPerClick
 
         Dim inStream As StreamReader = Nothing
 
         Try
-            _FileName = System.Web.HttpContext.Current.Server.MapPath("~/App_Data/IXROZA/PayPerClick.xml")
+            _FileName = System.Web.HttpContext.Current.Server.MapPath("~/App_Data/HKB/PayPerClick.xml")
 
             Dim objXmlSerializer As XmlSerializer
-            objXmlSerializer = New XmlSerializer(GetType(IXROZA_PayPerClick))
+            objXmlSerializer = New XmlSerializer(GetType(HKB_PayPerClick))
             ' Both handlers do nothing, so elements and attributes the class does not map are
             ' skipped and deserialization carries on.
             AddHandler objXmlSerializer.UnknownNode, New XmlNodeEventHandler(AddressOf serializer_UnknownNode)
             AddHandler objXmlSerializer.UnknownAttribute, New XmlAttributeEventHandler(AddressOf serializer_UnknownAttribute)
 
             Dim _recs_Count As Integer
-            Dim _recs() As IXROZA_PayPerClickPayPerClick_Record
+            Dim _recs() As HKB_PayPerClickPayPerClick_Record
 
             inStream = New StreamReader(_FileName)
 
-            clsIXROZA_PayPerClick = New IXROZA_PayPerClick
-            clsIXROZA_PayPerClick = CType(objXmlSerializer.Deserialize(inStream), IXROZA_PayPerClick)
+            clsIXROZA_PayPerClick = New HKB_PayPerClick
+            clsIXROZA_PayPerClick = CType(objXmlSerializer.Deserialize(inStream), HKB_PayPerClick)
 
             ' Closing here releases the file before the loop, and the reader is not read again.
             If inStream IsNot Nothing Then
@@ -112,25 +112,25 @@ Public Class IXROZA_Landings_PayPerClicks_Report
           ByVal p_Count As Integer, ByVal p_DomainName As String) As Integer
 
         Dim _FileName As String
-        Dim clsIXROZA_PayPerClick As IXROZA_PayPerClick
+        Dim clsIXROZA_PayPerClick As HKB_PayPerClick
 
         Dim inStream As StreamReader = Nothing
 
         Try
-            _FileName = System.Web.HttpContext.Current.Server.MapPath("~/App_Data/IXROZA/PayPerClick.xml")
+            _FileName = System.Web.HttpContext.Current.Server.MapPath("~/App_Data/HKB/PayPerClick.xml")
 
             Dim objXmlSerializer As XmlSerializer
-            objXmlSerializer = New XmlSerializer(GetType(IXROZA_PayPerClick))
+            objXmlSerializer = New XmlSerializer(GetType(HKB_PayPerClick))
             AddHandler objXmlSerializer.UnknownNode, New XmlNodeEventHandler(AddressOf serializer_UnknownNode)
             AddHandler objXmlSerializer.UnknownAttribute, New XmlAttributeEventHandler(AddressOf serializer_UnknownAttribute)
 
             Dim _recs_Count As Integer
-            Dim _recs() As IXROZA_PayPerClickPayPerClick_Record
+            Dim _recs() As HKB_PayPerClickPayPerClick_Record
 
             inStream = New StreamReader(_FileName)
             clsIXROZA_PayPerClick = Nothing
-            clsIXROZA_PayPerClick = New IXROZA_PayPerClick
-            clsIXROZA_PayPerClick = CType(objXmlSerializer.Deserialize(inStream), IXROZA_PayPerClick)
+            clsIXROZA_PayPerClick = New HKB_PayPerClick
+            clsIXROZA_PayPerClick = CType(objXmlSerializer.Deserialize(inStream), HKB_PayPerClick)
 
             If inStream IsNot Nothing Then
                 inStream.Close()

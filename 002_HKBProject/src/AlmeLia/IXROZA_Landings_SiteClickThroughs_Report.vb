@@ -26,7 +26,7 @@ Public Class IXROZA_Landings_SiteClickThroughs_Report
 
         Try
 
-            _FileName = System.Web.HttpContext.Current.Server.MapPath("~/App_Data/IXROZA/BounceRate.xml")
+            _FileName = System.Web.HttpContext.Current.Server.MapPath("~/App_Data/HKB/BounceRate.xml")
 
             Dim objXmlSerializer As XmlSerializer
             objXmlSerializer = New XmlSerializer(GetType(BounceRateData))
@@ -149,7 +149,7 @@ Public Class IXROZA_Landings_SiteClickThroughs_Report
 
         Try
 
-            _FileName = System.Web.HttpContext.Current.Server.MapPath("~/App_Data/IXROZA/BounceRate.xml")
+            _FileName = System.Web.HttpContext.Current.Server.MapPath("~/App_Data/HKB/BounceRate.xml")
 
             Dim objXmlSerializer As XmlSerializer
             objXmlSerializer = New XmlSerializer(GetType(BounceRateData))

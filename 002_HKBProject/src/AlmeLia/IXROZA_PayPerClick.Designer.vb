@@ -6,9 +6,9 @@ Namespace AlmeLia
      System.ComponentModel.DesignerCategoryAttribute("code"), _
      System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True), _
      System.Xml.Serialization.XmlRootAttribute([Namespace]:="", IsNullable:=False)> _
-    Partial Public Class IXROZA_PayPerClick
+    Partial Public Class HKB_PayPerClick
 
-        Private payPerClick_RecordField() As IXROZA_PayPerClickPayPerClick_Record
+        Private payPerClick_RecordField() As HKB_PayPerClickPayPerClick_Record
 
         Private versionField As String
 
@@ -16,11 +16,11 @@ Namespace AlmeLia
 
         '''<remarks/>
         <System.Xml.Serialization.XmlElementAttribute("PayPerClick_Record")> _
-        Public Property PayPerClick_Record() As IXROZA_PayPerClickPayPerClick_Record()
+        Public Property PayPerClick_Record() As HKB_PayPerClickPayPerClick_Record()
             Get
                 Return Me.payPerClick_RecordField
             End Get
-            Set(ByVal value As IXROZA_PayPerClickPayPerClick_Record())
+            Set(ByVal value As HKB_PayPerClickPayPerClick_Record())
                 Me.payPerClick_RecordField = value
             End Set
         End Property
@@ -54,7 +54,7 @@ Namespace AlmeLia
      System.Diagnostics.DebuggerStepThroughAttribute(), _
      System.ComponentModel.DesignerCategoryAttribute("code"), _
      System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=True)> _
-    Partial Public Class IXROZA_PayPerClickPayPerClick_Record
+    Partial Public Class HKB_PayPerClickPayPerClick_Record
 
         Private searchEngineField As String
 

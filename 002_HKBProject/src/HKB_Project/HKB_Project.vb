@@ -333,7 +333,7 @@ Public Class HKB_Dashboard_Report_Landings_1Day
                     ' "red shoes".
                     ljRs(m_RecordCount).m_Keyword = HttpUtility.UrlDecode(m_ElementArray(index).Keyword_String)
                     ljRs(m_RecordCount).m_DateLanded = CType(m_ElementArray(index).Date, Date)
-                    ljRs(m_RecordCount).m_TimeLanded = CType(m_ElementArray(index).Time, TimeSpan)
+                    ljRs(m_RecordCount).m_TimeLanded = CType(m_ElementArray(index).Time, Date)
                     ljRs(m_RecordCount).m_LandingCount = m_ElementArray(index).Count
                     ljRs(m_RecordCount).m_PageIndex = m_ElementArray(index).Index
                     ljRs(m_RecordCount).m_SourceIPAddress = m_ElementArray(index).Source_IPAddress

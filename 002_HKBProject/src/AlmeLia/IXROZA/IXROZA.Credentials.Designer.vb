@@ -1,4 +1,4 @@
-Namespace AlmeLia.IXROZA
+Namespace HKB_Project.HKB
     <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.42"), _
      System.SerializableAttribute(), _
      System.Diagnostics.DebuggerStepThroughAttribute(), _

@@ -11,7 +11,7 @@ Imports System.Xml
 Imports System.Xml.XPath
 Imports System.Xml.Serialization
 
-Namespace AlmeLia.Rampart
+Namespace HKB_Project.Rampart
 '''<remarks/>
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.42"),  _
  System.SerializableAttribute(),  _

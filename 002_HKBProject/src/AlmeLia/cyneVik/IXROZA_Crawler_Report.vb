@@ -14,22 +14,18 @@ Imports System.Web.Mail
 Imports AlmeLia.cyneVik
 Imports AlmeLia.cyneVik.IXROZA_Crawler_Report_Generate_SEO_ListOf_RequiredFixes
 
-Namespace AlmeLia.cyneVik
-Partial Public Class IXROZA_Crawler_Report
+Namespace HKB_Project.cyneVik
+Partial Public Class HKB_Crawler_Report
     Inherits System.Web.UI.WebControls.WebControl
 
 #Region "------------------------------------------ Module Declarations --------------------------------------------"
     ' Create Controls  - Modules
-    Dim td_IXROZA_Report_Container_Data_Container As TableCell
 
 
     ' Postback Declarations
     '-------- Search Boxes
-    Dim panel_CrawlerReport_7DayReport As Panel
 
     ' Report Containers
-    Dim td_CR_SBN_YAHOO_Report_Container As TableCell
-    Dim td_CR_VJ_7Day_Report_Container As TableCell
 
 #End Region
 
@@ -41,7 +37,7 @@ Partial Public Class IXROZA_Crawler_Report
     ''' NullReferenceException. Each folder is a header row with the name, help link and an Open
     ''' toggle, then a hidden panel listing that crawler's visits.
     ''' </summary>
-    Private Sub generate_IXROZA_Report_Yahoo_ByName()
+    Private Sub generate_HKB_Report_Yahoo_ByName()
 
         ' Create Clientscript Manager - Used to create Client-Side Scripts
         Dim cs As ClientScriptManager = Page.ClientScript
@@ -53,8 +49,8 @@ Partial Public Class IXROZA_Crawler_Report
 
         ' Report_Count is read before create_Crawler_Statistics_Report fills the list. It sizes
         ' both the array and the outer loop.
-        Dim crawlerStats As New IXROZA_Crawler_Report_Statistics_Yahoo
-        Dim totalRecord_Count As Integer = crawlerStats.Report_Count
+        Dim crawlerStats As New HKB_Crawler_Report_Statistics_Yahoo
+        Dim totalRecord_Count As Integer = crawlerStats.get_Report_Count()
         ' A VB array bound is the upper index, so this holds Report_Count + 1 slots. The loop
         ' below reads only indices 0 to Report_Count - 1.
         Dim crawlerStatistics_List(totalRecord_Count) As structure_CrawlerStatisitcs_Yahoo
@@ -532,10 +528,10 @@ Partial Public Class IXROZA_Crawler_Report
 #Region "------------------------------------------ Module: 7day Report Journel --------------------------------------------"
     ''' <summary>
     ''' Builds the 800px scrolling panel for the seven-day journal inside
-    ''' td_IXROZA_Report_Container_Data_Container. That cell must already exist. It creates the
+    ''' td_HKB_Report_Container_Data_Container. That cell must already exist. It creates the
     ''' header row (title, help icon, "Day") and an empty spanning cell for the journal entries.
     ''' </summary>
-    Private Sub module_IXROZA_Report_7Day_Journel()
+    Private Sub module_HKB_Report_7Day_Journel()
 
         ' Create Clientscript Manager - Used to create Client-Side Scripts
         Dim cs As ClientScriptManager = Page.ClientScript
@@ -555,7 +551,7 @@ Partial Public Class IXROZA_Crawler_Report
             .Visible = True
         End With
         ' Add to Control Tree
-        td_IXROZA_Report_Container_Data_Container.Controls.Add(panel_CrawlerReport_7DayReport)
+        td_HKB_Report_Container_Data_Container.Controls.Add(panel_CrawlerReport_7DayReport)
 
         ' Declarations
         Dim table_7DayReport_Header As Table

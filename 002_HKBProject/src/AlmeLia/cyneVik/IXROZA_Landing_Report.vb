@@ -9,8 +9,8 @@ Imports AjaxControlToolkit
 Imports AjaxControlToolkit.UpdatePanelAnimationExtender
 Imports AjaxControlToolkit.CollapsiblePanelExtender
 
-Namespace AlmeLia.cyneVik
-Partial Public Class IXROZA_Landing_Report
+Namespace HKB_Project.cyneVik
+Partial Public Class HKB_Landing_Report
     Inherits WebControl
 
     ''' <summary>

@@ -13,10 +13,10 @@ Namespace HKB_Project.cyneVik
 Public Class HKB_Capture_Class
 
 
-    Dim MySearchEngine() As cyneVik.SearchCountDataSearchEngine
-    Private MyLandingRecord() As cyneVik.LandingRecordDataLandingRecord
-    Private MyLandingJournel() As cyneVik.LandingJournelDataLandingJournel
-    Private MyLandingKeywordPage() As cyneVik.Landing_Keyword_DataLanding_Record
+    Dim MySearchEngine() As SearchCountDataSearchEngine
+    Private MyLandingRecord() As LandingRecordDataLandingRecord
+    Private MyLandingJournel() As LandingJournelDataLandingJournel
+    Private MyLandingKeywordPage() As Landing_Keyword_DataLanding_Record
 
     ''' <summary>
     ''' Returns False when the data folder's creation time rounds to zero whole days before the

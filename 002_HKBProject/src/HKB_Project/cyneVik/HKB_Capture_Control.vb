@@ -704,7 +704,7 @@ Namespace HKB_Project.cyneVik
                     'Record PayPerClick Information
                     If bool_Insert = True Then
 
-                        Dim Record_UpdatePPC_Journal_Proc As New HKB_Capture_Update_PayPerClick_Journal_Proc()
+                        Dim Record_UpdatePPC_Journal_Proc As New IXROZA_Capture_Update_PayPerClick_Journal_Proc()
 
                         Record_UpdatePPC_Journal_Proc.update_PayPerClick_Journal_XML(SearchEngine_Url, RawData, LandingPage, RawData_ReferalSource, m_Variable_Name, m_Variable_Value)
                         Record_UpdatePPC_Journal_Proc = Nothing

@@ -18,7 +18,7 @@ Namespace HKB_Project.cyneVik
             Dim obj_Bots As New HKB_Crawler_Report_Statistics_Ask
             'Show all the bots from the system
             Dim bot_Next_Ctr As Integer
-            Dim bot_Dim_Ctr As Integer = obj_Bots.Report_Count 'Returns the number of Crawlers in the database
+            Dim bot_Dim_Ctr As Integer = obj_Bots.get_Report_Count() 'Returns the number of Crawlers in the database
             Dim bot_Control(bot_Dim_Ctr) As structure_CrawlerStatisitcs_Ask
             Dim bot_Counted As Integer = obj_Bots.create_Crawler_Statistics_Report(bot_Control, bot_Dim_Ctr)
 

@@ -44,7 +44,7 @@ Partial Public Class HKB_Crawler_Report
         ' ReDim takes an upper bound, not a length, so the array gets total_SBN_Records + 1 slots
         ' (for example, 4 gives indices 0 to 4). The render loop below reads only indices 0 to
         ' total_SBN_Records - 1. A count of 0 gives a one-slot array and renders no folders.
-        total_SBN_Records = hkb_rptstat_bing.Report_Count
+        total_SBN_Records = hkb_rptstat_bing.get_Report_Count()
 
         'Resize the statistical structure
         ReDim arr_crawlers(total_SBN_Records)

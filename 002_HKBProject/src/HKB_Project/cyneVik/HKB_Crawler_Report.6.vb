@@ -29,7 +29,7 @@ Namespace HKB_Project.cyneVik
             Dim rptData() As structure_CrawlerStatisitcs_Google
 
             rpt = New HKB_Crawler_Report_Statistics_Google
-            Dim nRows As Integer = rpt.Report_Count
+            Dim nRows As Integer = rpt.get_Report_Count()
             ReDim rptData(nRows)
             result = rpt.create_Crawler_Statistics_Report(rptData, nRows)
 

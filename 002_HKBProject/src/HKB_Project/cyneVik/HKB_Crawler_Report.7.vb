@@ -62,7 +62,7 @@ Partial Public Class HKB_Crawler_Report
         ' Virtual Journel 7-Day Report 
         virtualJournel = New HKB_Crawler_Report_Journel_7Day
 
-        virtualJournel_7DayResults_RecordCount = CInt(virtualJournel.Report_Count)
+        virtualJournel_7DayResults_RecordCount = CInt(virtualJournel.get_Report_Count())
         ' ReDim takes the upper bound, not the length. A count of 5 allocates indices 0 to 5, six
         ' elements, while the loop below reads only 0 to 4.
         ReDim virtualJournel_7DayResults(virtualJournel_7DayResults_RecordCount)

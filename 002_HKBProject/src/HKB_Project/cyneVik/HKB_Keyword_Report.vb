@@ -972,7 +972,7 @@ Public Class HKB_Keyword_Report
         ' Create Class
         Dim HKB_Domain_Name As String = System.Web.HttpContext.Current.Request.Url.Host.ToUpper()
         Dim HKB_Keyword_Report_RawKeywords_Container As New HKB_Keyword_Report_RawKeywords()
-        Dim RecordCount As Integer = CInt(HKB_Keyword_Report_RawKeywords_Container.Report_Count)
+        Dim RecordCount As Integer = CInt(HKB_Keyword_Report_RawKeywords_Container.get_Report_Count())
         Dim Keyword_Report_RawData_Record(RecordCount) As structure_Keyword_Report_RawData
 
         ' Load Raw Report Data Fields
@@ -1314,7 +1314,7 @@ Public Class HKB_Keyword_Report
             Dim TodayDate As DateTime = CDate(DateTime.Now.ToString("yyyy-MM-dd"))
 
             Dim HKB_Keyword_Report_Journel_7Day_Container As New HKB_Keyword_Report_Journel_7Day()
-            Dim RecordCount As Integer = CInt(HKB_Keyword_Report_Journel_7Day_Container.Report_Count)
+            Dim RecordCount As Integer = CInt(HKB_Keyword_Report_Journel_7Day_Container.get_Report_Count())
             Dim Keyword_Report_Journel_7Day_Record(RecordCount) As structure_Keyword_Journal_7Day
 
             ' Load Raw Report Data Fields

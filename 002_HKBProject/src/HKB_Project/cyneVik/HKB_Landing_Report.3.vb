@@ -36,16 +36,6 @@ Partial Public Class HKB_Landing_Report : Inherits WebControl
 #End Region
 
 #Region "Local Module Global Properties"
-    ''' <summary>
-    ''' Passed unchanged as CSS class names to the labels.
-    ''' </summary>
-    Public Property CssStyle_Text As String
-    Public Property CssStyle_LabelText As String
-    ''' <summary>
-    ''' Passed unchanged as inline CSS colour values.
-    ''' </summary>
-    Public Property Text_FontColor As String
-    Public Property Background_Color As String
 #End Region
 
 #Region "Local Module Functions"

@@ -164,7 +164,7 @@ Namespace HKB_Project.cyneVik
             Dim cssColor_RowTwoBG = "rgb(0,0,0)"
 
             Dim cCount_LandingPages As Integer
-            Dim Site_ClickThroughs_Report As New HKB_Landings_SiteClickThroughs_Report
+            Dim Site_ClickThroughs_Report As New IXROZA_Landings_SiteClickThroughs_Report
 
             '------------------------------------------------------------
             '	Data Grabs

@@ -34,7 +34,7 @@ Namespace HKB_Project.cyneVik
             Dim color_Odd As String = "rgb(44,44,44)"
             Dim color_Even As String = "rgb(0,0,0)"
 
-            Dim journelGet As New HKB_Landings_PayPerClicks_Report
+            Dim journelGet As New IXROZA_Landings_PayPerClicks_Report
             Dim landing_SQL_Statment As String = Nothing
             Dim authenticate As Integer = 0
 

@@ -18,7 +18,7 @@ Namespace HKB_Project.cyneVik
 
             Dim hkb_Landing_Report_Object As HKB_Landings_Backlinks_Report
 
-            Dim lstruct_Backlinks() As HKB_Project.cyneVik.structure_Backlinks   ' pull the important values from the table _landing-_Journel
+            Dim lstruct_Backlinks() As structure_Backlinks   ' pull the important values from the table _landing-_Journel
 
             Dim current_Host As String  ' the host / domain where This entire project is running
 

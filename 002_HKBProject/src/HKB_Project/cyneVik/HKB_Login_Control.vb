@@ -1247,10 +1247,10 @@ Namespace HKB_Project.cyneVik
             verify_Credentials = 2
 
             ' INITIALIZE CLIENT SUBCLASS
-            Dim credentialLogin As HKB_Project.cyneVik.HKB_Credentials_Class
+            Dim credentialLogin As HKB_Credentials_Class
             ' A new instance is created for each attempt, so no state is carried between logins by
             ' this control.
-            credentialLogin = New HKB_Project.cyneVik.HKB_Credentials_Class
+            credentialLogin = New HKB_Credentials_Class
 
             ' CHECK BASE FILE SYSTEM
             credentialLogin.check_Files_And_Folders()

@@ -22,7 +22,6 @@ Namespace HKB_Project.cyneVik
         Dim UpdateProgress_HKB_Container_Report As UpdateProgress
 
         Dim updatePanel_HKB_Container As UpdatePanel
-        Dim td_HKB_Report_Container_Data_Container As TableCell
 
         Dim panel_CrawlerReport_ALL_ByName As Panel
         Dim panel_CrawlerReport_Ask_ByName As Panel
@@ -40,8 +39,6 @@ Namespace HKB_Project.cyneVik
         Dim td_HKB_CR_RobotsTxt_Report_Container As TableCell
         Dim td_HKB_CR_Sitemap_Report_Container As TableCell
 
-        Dim panel_CrawlerStatistics_BarGraph As Panel
-        Dim img_CrawlerCount_LandingTime_Graph_II As Image
 
         Dim panel_HKB_RobotsTxt As Panel
         Dim panel_HKB_SitemapXml As Panel

@@ -1226,7 +1226,7 @@ Namespace HKB_Project.cyneVik
                 'set the Rampart_Report_Directory
                 Dim hkb_Rampart_ReportHandle As New HKB_Rampart_Report_AttackCount
                 'Pass In BY_REF the RankByName
-                Dim arraySize As Integer = hkb_Rampart_ReportHandle.Report_Count
+                Dim arraySize As Integer = hkb_Rampart_ReportHandle.get_Report_Count()
                 ' VB takes the declared bound as the upper index, so this array holds arraySize +
                 ' 1 elements, and the loop reads only 0 to arraySize - 1. The loop bound is read
                 ' after create_Rampart_AttackCount_Report returns, so it uses whatever arraySize
@@ -1589,7 +1589,7 @@ Namespace HKB_Project.cyneVik
             'set the Rampart_Report_Directory
             Dim hkb_Rampart_ReportHandle As New HKB_Rampart_Report_Blacklist
             'Pass In BY_REF the RankByName
-            Dim arraySize As Integer = hkb_Rampart_ReportHandle.Report_Count
+            Dim arraySize As Integer = hkb_Rampart_ReportHandle.get_Report_Count()
             ' Holds arraySize + 1 elements because the bound is the upper index; only the first
             ' arraySize are drawn, and a count of 0 draws nothing.
             Dim Rampart_Report_SortByDate(arraySize) As structure_Rampart_Report_Blacklist
@@ -1851,7 +1851,7 @@ Namespace HKB_Project.cyneVik
                 '<CREATE RESPONSE DATA ARRAY > (hkb_JournelReportData)
                 Dim hkb_JournelReportRequest As New HKB_Rampart_Report_Journel_7Day
                 'Pass In BY_REF the RankByName
-                arraySize = hkb_JournelReportRequest.Report_Count
+                arraySize = hkb_JournelReportRequest.get_Report_Count()
                 Dim Rampart_Report_7Day(arraySize) As structure_Rampart_Report_Journel_7Day
                 'Go get the Data
                 XML_Read_Flag = hkb_JournelReportRequest.create_Rampart_Journel_Report_7Day(Rampart_Report_7Day, arraySize)

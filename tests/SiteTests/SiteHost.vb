@@ -1,0 +1,86 @@
+Imports System.Diagnostics
+Imports System.Net
+Imports System.Net.Http
+Imports System.Net.Sockets
+
+''' <summary>
+''' Starts the site through host/start.sh (nginx + fastcgi-mono-server4) on a free loopback port,
+''' from a fresh copy of the site folder, and stops it on Dispose.
+''' </summary>
+Public Class SiteHost
+    Implements IDisposable
+
+    Public ReadOnly Root As String
+    Public ReadOnly SiteDir As String
+    Public ReadOnly Port As Integer
+    Private ReadOnly host As Process
+
+    Public Sub New()
+        Root = AppContext.BaseDirectory
+        Do Until File.Exists(Path.Combine(Root, "host", "start.sh"))
+            Root = Path.GetDirectoryName(Root.TrimEnd("/"c))
+        Loop
+        SiteDir = Path.Combine(Path.GetTempPath(), "hkb-site-" & Guid.NewGuid().ToString("N"))
+        CopyTree(Path.Combine(Root, "site"), SiteDir)
+        Port = FreePort()
+        host = Process.Start(New ProcessStartInfo("bash", String.Format("""{0}"" {1} ""{2}""", Path.Combine(Root, "host", "start.sh"), Port, SiteDir)) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        For i As Integer = 1 To 120
+            Try
+                Using c As New TcpClient("127.0.0.1", Port)
+                End Using
+                Exit For
+            Catch ex As SocketException
+                Threading.Thread.Sleep(500)
+            End Try
+        Next
+    End Sub
+
+    Private Shared Sub CopyTree(source As String, target As String)
+        Directory.CreateDirectory(target)
+        For Each f As String In Directory.GetFiles(source)
+            File.Copy(f, Path.Combine(target, Path.GetFileName(f)))
+        Next
+        For Each d As String In Directory.GetDirectories(source)
+            If Path.GetFileName(d) <> "App_Data" Then CopyTree(d, Path.Combine(target, Path.GetFileName(d)))
+        Next
+    End Sub
+
+    Private Shared Function FreePort() As Integer
+        Do
+            Dim l As New TcpListener(IPAddress.Loopback, 0)
+            l.Start()
+            Dim p As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
+            l.Stop()
+            If p < 64000 Then
+                Try
+                    Dim l2 As New TcpListener(IPAddress.Loopback, p + 1000)
+                    l2.Start()
+                    l2.Stop()
+                    Return p
+                Catch ex As SocketException
+                End Try
+            End If
+        Loop
+    End Function
+
+    ''' <summary>A client of its own (cookies kept, redirects not followed) for one visitor.</summary>
+    Public Function NewClient() As HttpClient
+        Dim handler As New HttpClientHandler With {.CookieContainer = New CookieContainer(), .AllowAutoRedirect = False}
+        Return New HttpClient(handler) With {.BaseAddress = New Uri("http://127.0.0.1:" & Port & "/"), .Timeout = TimeSpan.FromMinutes(3)}
+    End Function
+
+    Public Function GetText(url As String) As String
+        Using c As HttpClient = NewClient()
+            Return c.GetStringAsync(url).Result
+        End Using
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Process.Start("kill", "-TERM " & host.Id).WaitForExit()
+        host.WaitForExit(20000)
+        Try
+            Directory.Delete(SiteDir, True)
+        Catch ex As IOException
+        End Try
+    End Sub
+End Class
