@@ -84,3 +84,30 @@ Public Class SiteHost
         End Try
     End Sub
 End Class
+
+''' <summary>
+''' Posts an ASP.NET form back as a browser would: every hidden field of the page it came from,
+''' plus the given fields.
+''' </summary>
+Public Module WebForms
+    Public Function PostBack(client As HttpClient, url As String, pageHtml As String, fields As Dictionary(Of String, String)) As HttpResponseMessage
+        Dim form As New Dictionary(Of String, String)
+        For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(pageHtml, "<input type=""hidden"" name=""([^""]+)"" id=""[^""]*"" value=""([^""]*)""")
+            form(m.Groups(1).Value) = Net.WebUtility.HtmlDecode(m.Groups(2).Value)
+        Next
+        For Each f In fields
+            form(f.Key) = f.Value
+        Next
+        Return client.PostAsync(url, New FormUrlEncodedContent(form)).Result
+    End Function
+
+    ''' <summary>Submits the login form of HKB_Login.aspx and returns the answer.</summary>
+    Public Function Login(client As HttpClient, user As String, token As String) As HttpResponseMessage
+        Const page As String = "cyneVik/HKB/HKB_Login.aspx"
+        Dim html As String = client.GetStringAsync(page).Result
+        Return PostBack(client, page, html, New Dictionary(Of String, String) From {
+            {"HKB_Login_txt_Login_Form_AccountName_Field", user},
+            {"HKB_Login_txt_Login_Form_Password_Field", token},
+            {"HKB_Login_bt_Login_Form_Submit", "enter"}})
+    End Function
+End Module

@@ -59,7 +59,7 @@ Public Class HKB_Capture_Bounce_Update_PageView_Proc
         Dim writer1 As StreamWriter
         Dim b_found As Boolean
         writer1 = Nothing
-        Monitor.Enter(Me)
+        Monitor.Enter(GetType(BounceRateData))
         Try
             Dim lp, p_lp As String
             Dim page_view_count As Integer
@@ -237,8 +237,9 @@ Public Class HKB_Capture_Bounce_Update_PageView_Proc
             ' The error is logged and not rethrown, so the page view from a failed update is lost.
             HKB_Capture_Bounce_Update_Pageview_Record_Error(m_ErrorLog_Path, exception.Message.ToString, _
                                                                 exception.StackTrace.ToString)
+        Finally
+        Monitor.Exit(GetType(BounceRateData))
         End Try
-        Monitor.Exit(Me)
 
     End Sub
 

@@ -45,7 +45,7 @@ Public Class HKB_Capture_Bounce_Update_RegisterBounce_Proc
 
         Dim reader As StreamReader = Nothing
         Dim writer As StreamWriter = Nothing
-        Monitor.Enter(Me)
+        Monitor.Enter(GetType(BounceRateData))
         Try
 
             Dim lp As String
@@ -155,8 +155,9 @@ Public Class HKB_Capture_Bounce_Update_RegisterBounce_Proc
             ' Errors are logged and not rethrown, so a failed update loses that decrement.
             HKB_Capture_Bounce_Update_RegisterBounce_Record_Error(m_ErrorLog_Path, exception.Message.ToString, _
                                                                 exception.StackTrace.ToString)
+        Finally
+        Monitor.Exit(GetType(BounceRateData))
         End Try
-        Monitor.Exit(Me)
 
     End Sub
     Protected Sub serializer_UnknownNode _

@@ -41,7 +41,7 @@ Namespace HKB_Project
             Dim fileStreamReader As StreamReader = Nothing
             Dim fileStreamWriter_User As StreamWriter = Nothing
             Dim fileStreamWriter_Admin As StreamWriter = Nothing
-            Monitor.Enter(Me)
+            Monitor.Enter(GetType(BounceRateData))
             Try
                 Dim serializer As XmlSerializer = Nothing
                 serializer = New XmlSerializer(GetType(BounceRateData))
@@ -155,8 +155,9 @@ Namespace HKB_Project
                 If fileStreamWriter_Admin IsNot Nothing Then fileStreamWriter_Admin.Dispose()
                 If fileStreamWriter_Admin IsNot Nothing Then fileStreamWriter_Admin = Nothing
                 Call HKB_Capture_Bounce_Update_RegisterLanding_Record_Error(m_ErrorLog_Path, ex.Message.ToString, ex.StackTrace.ToString)
+            Finally
+            Monitor.Exit(GetType(BounceRateData))
             End Try
-            Monitor.Exit(Me)
         End Sub
         '-------------------------------------------------------------------------------------------------------------
         Protected Sub serializer_UnknownNode _

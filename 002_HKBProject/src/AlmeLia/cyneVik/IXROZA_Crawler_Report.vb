@@ -217,7 +217,7 @@ Partial Public Class HKB_Crawler_Report
                     .Style.Add(HtmlTextWriterStyle.VerticalAlign, "middle")
                     .Style.Add(HtmlTextWriterStyle.PaddingLeft, "3px")
                     ' Attributes
-                    .ImageUrl = cs.GetWebResourceUrl(cstype, "AlmeLia.slide_Down.png")
+                    .ImageUrl = cs.GetWebResourceUrl(cstype, "HKB_Project.slide_Down.png")
                     ' This must stay identical to the label's onclick so both targets act on the
                     ' same panel and indicator.
                     .Attributes.Add("onclick", "expand_CS_SBN_Yahoo_FolderContainer('_panel_CR_SBN_YAHOO_Folder_Container_" + iCnt.ToString + "', '_lbl_CR_SBN_YAHOO_Slider_Field_" + iCnt.ToString + "', " + iCnt.ToString + ");")
@@ -618,7 +618,7 @@ Partial Public Class HKB_Crawler_Report
             ' ID
             .ID = Me.ID & "_Crawlers_Report_Statistics_7Day_HelpIcon"
             ' Styling
-            .ImageUrl = cs.GetWebResourceUrl(cstype, "AlmeLia.ib_Help_26.png")
+            .ImageUrl = cs.GetWebResourceUrl(cstype, "HKB_Project.ib_Help_26.png")
             .Style.Add(HtmlTextWriterStyle.PaddingLeft, "5px")
             .Style.Add(HtmlTextWriterStyle.VerticalAlign, "middle")
             .Style.Add(HtmlTextWriterStyle.Cursor, "pointer")

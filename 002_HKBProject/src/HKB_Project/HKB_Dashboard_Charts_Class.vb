@@ -1,0 +1,65 @@
+Namespace HKB_Project
+''' <summary>
+''' Draws the dashboard's graphs of today's activity (one column per hour, or per crawler) and
+''' returns the URL of the PNG the dashboard shows.
+''' </summary>
+Public Class HKB_Dashboard_Charts_Class
+
+    Public Function create_Todays_Website_Graph_Organic(ByVal Control_ID As String) As String
+        Dim times As New List(Of Date)
+        For Each landing As LandingJournelDataLandingJournel In HKB_Dashboard_Class.get_Todays_Landings()
+            times.Add(landing.Time)
+        Next
+        Return draw_Hours_Graph(Control_ID, "Today's organic landings by hour", times)
+    End Function
+
+    Public Function create_Todays_Website_Graph_PayPerClick(ByVal Control_ID As String) As String
+        Dim times As New List(Of Date)
+        Try
+            For Each rec As HKB_PayPerClickPayPerClick_Record In HKB_Landings_Charts_Class.read_Xml(Of HKB_PayPerClick)("PayPerClick.xml").PayPerClick_Record
+                If rec.DateLanded.Date = Date.Today Then times.Add(rec.TimeLanded)
+            Next
+        Catch ex As Exception
+        End Try
+        Return draw_Hours_Graph(Control_ID, "Today's pay per click landings by hour", times)
+    End Function
+
+    Public Function create_Todays_Website_Graph_Backlinks(ByVal Control_ID As String) As String
+        Dim times As New List(Of Date)
+        Try
+            For Each rec As HKB_BackLinkBackLink_Record In HKB_Landings_Charts_Class.read_Xml(Of HKB_BackLink)("BackLink.xml").BackLink_Record
+                If rec.DateLanded.Date = Date.Today Then times.Add(rec.TimeLanded)
+            Next
+        Catch ex As Exception
+        End Try
+        Return draw_Hours_Graph(Control_ID, "Today's backlink landings by hour", times)
+    End Function
+
+    ''' <summary>
+    ''' Today's visits of each crawler.
+    ''' </summary>
+    Public Function create_Todays_Crawler_Graph(ByVal Control_ID As String) As String
+        Dim names As New List(Of String)
+        Dim counts As New List(Of Integer)
+        For Each visit As SearchBot_JournelSearchBot_Record In HKB_Dashboard_Class.get_Todays_Crawler_Visits()
+            If Not names.Contains(visit.Bot_Name) Then
+                names.Add(visit.Bot_Name)
+                counts.Add(0)
+            End If
+            counts(names.IndexOf(visit.Bot_Name)) += 1
+        Next
+        Return HKB_Landings_Charts_Class.draw_Column_Graph(Control_ID, "Today's crawler visits", names, counts, "HKB_DB_Crawler_Graph.png")
+    End Function
+
+    Private Function draw_Hours_Graph(ByVal p_Control_ID As String, ByVal p_Title As String, ByVal p_Times As List(Of Date)) As String
+        Dim labels As New List(Of String)
+        Dim counts As New List(Of Integer)
+        For hour As Integer = 0 To 23
+            labels.Add(hour.ToString)
+            counts.Add(p_Times.FindAll(Function(x) x.Hour = hour).Count)
+        Next
+        Return HKB_Landings_Charts_Class.draw_Column_Graph(p_Control_ID, p_Title, labels, counts, "HKB_DB_Website_Graph.png")
+    End Function
+
+End Class
+End Namespace
