@@ -409,7 +409,7 @@ Public Class hmc
 
                 'Render the first menu item in the group collection with the top level control
                 If MenuItem_IsHyperLink Then
-                    If MenuItem_Image_Url Is String.Empty Then
+                    If MenuItem_Image_Url = String.Empty Then
                         Dim MenuItem_HyperLink As New Hyperlink
                         With MenuItem_HyperLink
                             ' The link has its own id, distinct from its cell's, so the colour
@@ -439,12 +439,12 @@ Public Class hmc
                                 ' single-quoted script literals, so they must not contain an
                                 ' apostrophe.
                                 .Attributes.Add("onmouseover", "hmcShowGroupPanel('" & ID & "_hmc1I" & MenuItem_Index.ToString _
-                                            & "', '" & ID & "_vmc1G" & MenuItem_Index.ToString & "', '" & MenuItem_RollOver_FontColor _
+                                            & "', '" & ID & "_hmcG" & MenuItem_Index.ToString & "', '" & MenuItem_RollOver_FontColor _
                                             & "', '" & MenuItem_RollOver_BackgroundColor & "', '" & MenuItem_ItemWidth & "', " & Group_PanelOffSetX _
                                             & ", " & Group_PanelOffSetY & "); hmcChangeColors('" & ID & "_hmc1I" & MenuItem_Index.ToString _
                                             & "', '" & MenuItem_RollOver_FontColor & "', '" & MenuItem_RollOver_BackgroundColor & "');")
                                 .Attributes.Add("onmouseout", "hmcHideGroupPanel('" & ID & "_hmc1I" & MenuItem_Index.ToString _
-                                            & "', '" & ID & "_vmc1G" & MenuItem_Index.ToString & "', '" & MenuItem_FontColor _
+                                            & "', '" & ID & "_hmcG" & MenuItem_Index.ToString & "', '" & MenuItem_FontColor _
                                             & "', '" & MenuItem_BackgroundColor & "'); hmcRestoreColors('" & ID & "_hmc1I" & MenuItem_Index.ToString _
                                             & "', '" & MenuItem_FontColor & "', '" & MenuItem_BackgroundColor & "');")
                             Else
@@ -580,8 +580,8 @@ Public Class hmc
                     Dim group_item_container As New Panel
                     With group_item_container
                         .CssClass = Group_PanelCss
-                        .Height = GroupItem_ItemHeight
-                        .Width = GroupItem_ItemWidth
+                        .Height = Group_PanelHeight
+                        .Width = Group_PanelWidth
                         .Attributes.Add("id", ID & "_hmcG" & MenuItem_Index.ToString)
                         .Style.Add(HtmlTextWriterStyle.ZIndex, ZIndex)
                         .Style.Add(HtmlTextWriterStyle.Position, "absolute")
@@ -1000,7 +1000,7 @@ Public Class hmc
 
                 'Render the first menu item in the group collection with the top level control
                 If MenuItem_IsHyperLink Then
-                    If MenuItem_Image_Url Is String.Empty Then
+                    If MenuItem_Image_Url = String.Empty Then
                         Dim MenuItem_HyperLink As New Hyperlink
                         With MenuItem_HyperLink
                             .Attributes.Add("id", ID & "_hmc1I" & MenuItem_Index.ToString)
