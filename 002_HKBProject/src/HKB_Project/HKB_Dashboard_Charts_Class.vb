@@ -14,24 +14,12 @@ Public Class HKB_Dashboard_Charts_Class
     End Function
 
     Public Function create_Todays_Website_Graph_PayPerClick(ByVal Control_ID As String) As String
-        Dim times As New List(Of Date)
-        Try
-            For Each rec As HKB_PayPerClickPayPerClick_Record In HKB_Landings_Charts_Class.read_Xml(Of HKB_PayPerClick)("PayPerClick.xml").PayPerClick_Record
-                If rec.DateLanded.Date = Date.Today Then times.Add(rec.TimeLanded)
-            Next
-        Catch ex As Exception
-        End Try
+        Dim times As List(Of Date) = HKB_Landings_Charts_Class.read_Records(Of HKB_PayPerClick, HKB_PayPerClickPayPerClick_Record)("PayPerClick.xml", Function(f) f.PayPerClick_Record).FindAll(Function(rec) rec.DateLanded.Date = Date.Today).ConvertAll(Function(rec) rec.TimeLanded)
         Return draw_Hours_Graph(Control_ID, "Today's pay per click landings by hour", times)
     End Function
 
     Public Function create_Todays_Website_Graph_Backlinks(ByVal Control_ID As String) As String
-        Dim times As New List(Of Date)
-        Try
-            For Each rec As HKB_BackLinkBackLink_Record In HKB_Landings_Charts_Class.read_Xml(Of HKB_BackLink)("BackLink.xml").BackLink_Record
-                If rec.DateLanded.Date = Date.Today Then times.Add(rec.TimeLanded)
-            Next
-        Catch ex As Exception
-        End Try
+        Dim times As List(Of Date) = HKB_Landings_Charts_Class.read_Records(Of HKB_BackLink, HKB_BackLinkBackLink_Record)("BackLink.xml", Function(f) f.BackLink_Record).FindAll(Function(rec) rec.DateLanded.Date = Date.Today).ConvertAll(Function(rec) rec.TimeLanded)
         Return draw_Hours_Graph(Control_ID, "Today's backlink landings by hour", times)
     End Function
 

@@ -46,21 +46,11 @@ Public Class HKB_Dashboard_Class
     End Function
 
     Friend Shared Function get_Todays_Landings() As List(Of LandingJournelDataLandingJournel)
-        Dim landings As New List(Of LandingJournelDataLandingJournel)
-        Try
-            landings.AddRange(HKB_Landings_Charts_Class.read_Xml(Of LandingJournelData)("LandingJournel.xml").LandingJournel)
-        Catch ex As Exception
-        End Try
-        Return landings.FindAll(Function(x) x.Date.Date = Date.Today)
+        Return HKB_Landings_Charts_Class.read_Records(Of LandingJournelData, LandingJournelDataLandingJournel)("LandingJournel.xml", Function(f) f.LandingJournel).FindAll(Function(x) x.Date.Date = Date.Today)
     End Function
 
     Friend Shared Function get_Todays_Crawler_Visits() As List(Of SearchBot_JournelSearchBot_Record)
-        Dim visits As New List(Of SearchBot_JournelSearchBot_Record)
-        Try
-            visits.AddRange(HKB_Landings_Charts_Class.read_Xml(Of SearchBot_Journel)("SearchBotJournel.xml").SearchBot_Record)
-        Catch ex As Exception
-        End Try
-        Return visits.FindAll(Function(x) x.Visit_Date.Date = Date.Today)
+        Return HKB_Landings_Charts_Class.read_Records(Of SearchBot_Journel, SearchBot_JournelSearchBot_Record)("SearchBotJournel.xml", Function(f) f.SearchBot_Record).FindAll(Function(x) x.Visit_Date.Date = Date.Today)
     End Function
 
 End Class

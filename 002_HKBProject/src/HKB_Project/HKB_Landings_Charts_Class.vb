@@ -16,13 +16,10 @@ Public Class HKB_Landings_Charts_Class
     ''' </summary>
     Public Function draw_LandingPage_BarGraphs_MultiSeries(ByVal Control_ID As String) As String
         Dim pages As New Dictionary(Of String, Integer)
-        Try
-            For Each rec As LandingRecordDataLandingRecord In read_Xml(Of LandingRecordData)("LandingRecord.xml").LandingRecord
-                If Not pages.ContainsKey(rec.LandingPage) Then pages(rec.LandingPage) = 0
-                pages(rec.LandingPage) += rec.Count
-            Next
-        Catch ex As Exception
-        End Try
+        For Each rec As LandingRecordDataLandingRecord In read_Records(Of LandingRecordData, LandingRecordDataLandingRecord)("LandingRecord.xml", Function(f) f.LandingRecord)
+            If Not pages.ContainsKey(rec.LandingPage) Then pages(rec.LandingPage) = 0
+            pages(rec.LandingPage) += rec.Count
+        Next
         Return draw_Column_Graph(Control_ID, "Landings by page", New List(Of String)(pages.Keys), New List(Of Integer)(pages.Values), "HKB_LandingCount_BarGraph.png")
     End Function
 
@@ -39,13 +36,7 @@ Public Class HKB_Landings_Charts_Class
     ''' Search engine landings per day over the last 21 days, from LandingJournel.xml.
     ''' </summary>
     Public Function draw_Organic_Keyword_Landing_Count_21Days(ByVal Control_ID As String) As String
-        Dim dates As New List(Of Date)
-        Try
-            For Each rec As LandingJournelDataLandingJournel In read_Xml(Of LandingJournelData)("LandingJournel.xml").LandingJournel
-                dates.Add(rec.Date)
-            Next
-        Catch ex As Exception
-        End Try
+        Dim dates As List(Of Date) = read_Records(Of LandingJournelData, LandingJournelDataLandingJournel)("LandingJournel.xml", Function(f) f.LandingJournel).ConvertAll(Function(rec) rec.Date)
         Return draw_Days_Graph(Control_ID, "Organic landings, last 21 days", dates, "HKB_LandingCount_30DayGraph.png")
     End Function
 
@@ -53,13 +44,7 @@ Public Class HKB_Landings_Charts_Class
     ''' Pay-per-click landings per day over the last 21 days, from PayPerClick.xml.
     ''' </summary>
     Public Function draw_PayPerClick_Marketing_Count_21Days(ByVal Control_ID As String) As String
-        Dim dates As New List(Of Date)
-        Try
-            For Each rec As HKB_PayPerClickPayPerClick_Record In read_Xml(Of HKB_PayPerClick)("PayPerClick.xml").PayPerClick_Record
-                dates.Add(rec.DateLanded)
-            Next
-        Catch ex As Exception
-        End Try
+        Dim dates As List(Of Date) = read_Records(Of HKB_PayPerClick, HKB_PayPerClickPayPerClick_Record)("PayPerClick.xml", Function(f) f.PayPerClick_Record).ConvertAll(Function(rec) rec.DateLanded)
         Return draw_Days_Graph(Control_ID, "Pay per click landings, last 21 days", dates, "HKB_PayPerClicks_TimeGraph.png")
     End Function
 
@@ -67,23 +52,23 @@ Public Class HKB_Landings_Charts_Class
     ''' Backlink landings per day over the last 21 days, from BackLink.xml.
     ''' </summary>
     Public Function draw_Backlinks_Website_Count_21Days(ByVal Control_ID As String) As String
-        Dim dates As New List(Of Date)
-        Try
-            For Each rec As HKB_BackLinkBackLink_Record In read_Xml(Of HKB_BackLink)("BackLink.xml").BackLink_Record
-                dates.Add(rec.DateLanded)
-            Next
-        Catch ex As Exception
-        End Try
+        Dim dates As List(Of Date) = read_Records(Of HKB_BackLink, HKB_BackLinkBackLink_Record)("BackLink.xml", Function(f) f.BackLink_Record).ConvertAll(Function(rec) rec.DateLanded)
         Return draw_Days_Graph(Control_ID, "Backlink landings, last 21 days", dates, "HKB_BackLinks_TimeGraph.png")
     End Function
 
     ''' <summary>
-    ''' Reads one of the data files of ~/App_Data/HKB; throws when it is missing or malformed.
+    ''' The records of one of the data files of ~/App_Data/HKB; none when the file is missing or
+    ''' cannot be read.
     ''' </summary>
-    Friend Shared Function read_Xml(Of T)(ByVal p_FileName As String) As T
-        Using reader As New StreamReader(HttpContext.Current.Server.MapPath("~/App_Data/HKB/" & p_FileName))
-            Return CType(New XmlSerializer(GetType(T)).Deserialize(reader), T)
-        End Using
+    Friend Shared Function read_Records(Of TFile, TRecord)(ByVal p_FileName As String, ByVal p_Records As Func(Of TFile, TRecord())) As List(Of TRecord)
+        Dim records As New List(Of TRecord)
+        Try
+            Using reader As New StreamReader(HttpContext.Current.Server.MapPath("~/App_Data/HKB/" & p_FileName))
+                records.AddRange(p_Records(CType(New XmlSerializer(GetType(TFile)).Deserialize(reader), TFile)))
+            End Using
+        Catch ex As Exception
+        End Try
+        Return records
     End Function
 
     ''' <summary>
