@@ -435,7 +435,7 @@ Public Class hmc_MenuControl_142
                                         ' unquoted as a number. An unset Height gives 0. Both
                                         ' handlers pass the item id first and the panel id second.
                                         .Attributes.Add("onmouseover", "hmc_Show_GroupPanel_JQuery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & Me.ID & "_hmcG" & menuCount.ToString & "', " & Height.Value.ToString & ");")
-                                        .Attributes.Add("onmouseout", "hmc_Show_GroupPanel_JQuery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & Me.ID & "_hmcG" & menuCount.ToString & "', " & Height.Value.ToString & ");")
+                                        .Attributes.Add("onmouseout", "hmc_Hide_GroupPanel_JQuery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & Me.ID & "_hmcG" & menuCount.ToString & "', " & Height.Value.ToString & ");")
                                     End If
                                 End With
                                 menuCell.Controls.Add(menuLink)
@@ -472,8 +472,8 @@ Public Class hmc_MenuControl_142
                                     ' height as a bare number.
                                     If groupItemCount > 0 Then
                                         'Change BackgroundColor and Font Color based on RollOver_BackGroundcolor, RollOver_FontColor, rollOver_FontColor
-                                        .Attributes.Add("onmouseover", "hmc_Show_GroupPanel_JQuery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & Me.ID & "_hmcG" & menuCount.ToString & "', '" & itemHeight & "'); hmcChangeColors('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & rollOver_FontColor & "', '" & rollOver_BackgroundColor & "');")
-                                        .Attributes.Add("onmouseout", "hmc_Hide_GroupPanel_JQuery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & Me.ID & "_hmcG" & menuCount.ToString & "', '" & itemHeight & "'); hmcChangeColors('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & rollOver_FontColor & "', '" & rollOver_BackgroundColor & "');")
+                                        .Attributes.Add("onmouseover", "hmc_Show_GroupPanel_JQuery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & Me.ID & "_hmcG" & menuCount.ToString & "', '" & itemHeight & "'); hmc_ChangeColors_JQuery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & rollOver_FontColor & "', '" & rollOver_BackgroundColor & "');")
+                                        .Attributes.Add("onmouseout", "hmc_Hide_GroupPanel_JQuery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & Me.ID & "_hmcG" & menuCount.ToString & "', '" & itemHeight & "'); hmc_RestoreColors_Jquery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & fontColor & "', '" & backgroundColor & "');")
                                     Else
                                         ' Without a panel, hover only swaps colours. The mouse-out
                                         ' call restores the item's own font and background
@@ -513,7 +513,7 @@ Public Class hmc_MenuControl_142
                                     .Text = label_Value
                                     If groupItemCount > 0 Then
                                         .Attributes.Add("onmouseover", "hmc_Show_GroupPanel_JQuery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & Me.ID & "_hmcG" & menuCount.ToString & "', '" & itemHeight & "');")
-                                        .Attributes.Add("onmouseout", "hmc_Hide_GroupPanel_JQuery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & Me.ID & "_hmcG" & menuCount.ToString & "', '" & itemHeight & "'); hmcChangeColors('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & rollOver_FontColor & "', '" & rollOver_BackgroundColor & "');")
+                                        .Attributes.Add("onmouseout", "hmc_Hide_GroupPanel_JQuery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & Me.ID & "_hmcG" & menuCount.ToString & "', '" & itemHeight & "'); hmc_RestoreColors_Jquery('" & Me.ID & "_hmcI" & menuCount.ToString & "', '" & fontColor & "', '" & backgroundColor & "');")
                                     End If
                                 End With
                                 menuCell.Controls.Add(menuLink)
