@@ -6,7 +6,7 @@
 <form id="form1" runat="server">
   <asp:ScriptManager ID="ScriptManager1" runat="server" />
   <p>A page of the site, recorded by HKB_Capture_Control.</p>
-  <hkb:HKB_Capture_Control ID="HKB_Capture" runat="server" />
+  <hkb:HKB_Capture_Control ID="HKB_Capture" runat="server" HKB_ShowCaptureProgram="True" Page_Theme="Gold" Powered_By="cyneVik" />
 </form>
 </body>
 </html>

@@ -38,10 +38,11 @@ Public Class SiteHost
     Private Shared Sub CopyTree(source As String, target As String)
         Directory.CreateDirectory(target)
         For Each f As String In Directory.GetFiles(source)
-            File.Copy(f, Path.Combine(target, Path.GetFileName(f)))
+            ' Data recorded by earlier runs stays behind: only the shipped folders are copied.
+            If Not f.Contains("App_Data") OrElse f.EndsWith(".gitkeep") Then File.Copy(f, Path.Combine(target, Path.GetFileName(f)))
         Next
         For Each d As String In Directory.GetDirectories(source)
-            If Path.GetFileName(d) <> "App_Data" Then CopyTree(d, Path.Combine(target, Path.GetFileName(d)))
+            CopyTree(d, Path.Combine(target, Path.GetFileName(d)))
         Next
     End Sub
 

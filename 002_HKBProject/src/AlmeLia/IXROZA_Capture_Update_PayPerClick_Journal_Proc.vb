@@ -31,7 +31,7 @@ Public Class IXROZA_Capture_Update_PayPerClick_Journal_Proc
         Dim a_IXROZA_Capture_Update_PayPerClick_Journal_Proc As New IXROZA_Capture_Update_PayPerClick_Journal_Proc
 
         a_IXROZA_Capture_Update_PayPerClick_Journal_Proc.m_PayPerClick_Path = System.Web.HttpContext.Current.Server.MapPath("~/App_Data/HKB/PayPerClick.xml")
-        a_IXROZA_Capture_Update_PayPerClick_Journal_Proc.m_ErrorLog_Path = System.Web.HttpContext.Current.Server.MapPath("~/cyneVik/IXROZA/logs/ixroza_Capture_Class.txt")
+        a_IXROZA_Capture_Update_PayPerClick_Journal_Proc.m_ErrorLog_Path = System.Web.HttpContext.Current.Server.MapPath("~/cyneVik/HKB/logs/ixroza_Capture_Class.txt")
 
         a_IXROZA_Capture_Update_PayPerClick_Journal_Proc.m_SearchEngine_Brand = p_SearchEngine_Brand
         ' The referrer is stored URL-decoded.

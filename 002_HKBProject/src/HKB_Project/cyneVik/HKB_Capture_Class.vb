@@ -57,7 +57,7 @@ Public Class HKB_Capture_Class
             End If
 
         Catch ex As Exception
-            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/App_Data/HKB/LandingJournel.xml"), ex.Message.ToString, ex.StackTrace.ToString)
+            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/cyneVik/HKB/logs/HKB_CaptureClass_Errors.txt"), ex.Message.ToString, ex.StackTrace.ToString)
         End Try
     End Function
 
@@ -214,7 +214,7 @@ Public Class HKB_Capture_Class
             Return m_Exists
 
         Catch ex As Exception
-            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/App_Data/HKB/LandingJournel.xml"), ex.Message.ToString, ex.StackTrace.ToString)
+            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/cyneVik/HKB/logs/HKB_CaptureClass_Errors.txt"), ex.Message.ToString, ex.StackTrace.ToString)
         End Try
     End Function
     ''' <summary>
@@ -403,7 +403,7 @@ Public Class HKB_Capture_Class
             If Not m_SWriter Is Nothing Then m_SWriter.Close()
             If Not m_SWriter Is Nothing Then m_SWriter.Dispose()
             If Not m_SWriter Is Nothing Then m_SWriter = Nothing
-            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/App_Data/HKB/LandingJournel.xml"), ex.Message.ToString, ex.StackTrace.ToString)
+            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/cyneVik/HKB/logs/HKB_CaptureClass_Errors.txt"), ex.Message.ToString, ex.StackTrace.ToString)
         End Try
 
 
@@ -455,7 +455,7 @@ Public Class HKB_Capture_Class
             If Not m_SWriter Is Nothing Then m_SWriter.Close()
             If Not m_SWriter Is Nothing Then m_SWriter.Dispose()
             If Not m_SWriter Is Nothing Then m_SWriter = Nothing
-            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/App_Data/HKB/LandingJournel.xml"), ex.Message.ToString, ex.StackTrace.ToString)
+            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/cyneVik/HKB/logs/HKB_CaptureClass_Errors.txt"), ex.Message.ToString, ex.StackTrace.ToString)
         End Try
 
 
@@ -503,7 +503,7 @@ Public Class HKB_Capture_Class
             If Not m_SWriter Is Nothing Then m_SWriter.Close()
             If Not m_SWriter Is Nothing Then m_SWriter.Dispose()
             If Not m_SWriter Is Nothing Then m_SWriter = Nothing
-            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/App_Data/HKB/LandingJournel.xml"), ex.Message.ToString, ex.StackTrace.ToString)
+            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/cyneVik/HKB/logs/HKB_CaptureClass_Errors.txt"), ex.Message.ToString, ex.StackTrace.ToString)
         End Try
 
 
@@ -523,7 +523,7 @@ Public Class HKB_Capture_Class
             Dim m_SearchCountData As New SearchCountData
             m_SearchCountData.Version = "2.0.0"
 
-            ' Sixteen engines are listed in alphabetical order. alexa.com is the only one seeded
+            ' Seventeen engines are listed, alphabetically but for exalead.com. alexa.com is the only one seeded
             ' with a count of 1, and the rest start at 0.
             Dim m_sc1 As New SearchCountDataSearchEngine
             m_sc1.Name = "alexa.com"
@@ -589,9 +589,12 @@ Public Class HKB_Capture_Class
             Dim m_sc22 As New SearchCountDataSearchEngine
             m_sc22.Name = "yellowpages.com"
             m_sc22.Count = 0
+            Dim m_sc23 As New SearchCountDataSearchEngine
+            m_sc23.Name = "exalead.com"
+            m_sc23.Count = 0
 
             ' The order of this array is the element order in the written file.
-            Dim m_Record() As SearchCountDataSearchEngine = {m_sc1, m_sc2, m_sc9, m_sc10, m_sc11, m_sc12, m_sc13, m_sc14, m_sc15, m_sc16, m_sc17, m_sc18, m_sc19, m_sc20, m_sc21, m_sc22}
+            Dim m_Record() As SearchCountDataSearchEngine = {m_sc1, m_sc2, m_sc9, m_sc10, m_sc11, m_sc12, m_sc13, m_sc14, m_sc15, m_sc16, m_sc17, m_sc18, m_sc19, m_sc20, m_sc21, m_sc22, m_sc23}
             m_SearchCountData.SearchEngine = m_Record
 
             Dim m_Serializer As XmlSerializer
@@ -609,7 +612,7 @@ Public Class HKB_Capture_Class
             If Not m_SWriter Is Nothing Then m_SWriter.Close()
             If Not m_SWriter Is Nothing Then m_SWriter.Dispose()
             If Not m_SWriter Is Nothing Then m_SWriter = Nothing
-            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/App_Data/HKB/LandingJournel.xml"), ex.Message.ToString, ex.StackTrace.ToString)
+            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/cyneVik/HKB/logs/HKB_CaptureClass_Errors.txt"), ex.Message.ToString, ex.StackTrace.ToString)
         End Try
 
 
@@ -659,7 +662,7 @@ Public Class HKB_Capture_Class
             If Not m_SWriter Is Nothing Then m_SWriter.Close()
             If Not m_SWriter Is Nothing Then m_SWriter.Dispose()
             If Not m_SWriter Is Nothing Then m_SWriter = Nothing
-            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/App_Data/HKB/LandingJournel.xml"), ex.Message.ToString, ex.StackTrace.ToString)
+            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/cyneVik/HKB/logs/HKB_CaptureClass_Errors.txt"), ex.Message.ToString, ex.StackTrace.ToString)
         End Try
 
     End Sub
@@ -721,7 +724,7 @@ Public Class HKB_Capture_Class
             If Not m_SWriter Is Nothing Then m_SWriter.Close()
             If Not m_SWriter Is Nothing Then m_SWriter.Dispose()
             If Not m_SWriter Is Nothing Then m_SWriter = Nothing
-            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/App_Data/HKB/LandingJournel.xml"), ex.Message.ToString, ex.StackTrace.ToString)
+            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/cyneVik/HKB/logs/HKB_CaptureClass_Errors.txt"), ex.Message.ToString, ex.StackTrace.ToString)
         End Try
     End Sub
     ''' <summary>
@@ -763,7 +766,7 @@ Public Class HKB_Capture_Class
             If Not m_SWriter Is Nothing Then m_SWriter.Close()
             If Not m_SWriter Is Nothing Then m_SWriter.Dispose()
             If Not m_SWriter Is Nothing Then m_SWriter = Nothing
-            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/App_Data/HKB/LandingJournel.xml"), ex.Message.ToString, ex.StackTrace.ToString)
+            Record_SearchKeyword_Capture_Error(HttpContext.Current.Server.MapPath("~/cyneVik/HKB/logs/HKB_CaptureClass_Errors.txt"), ex.Message.ToString, ex.StackTrace.ToString)
         End Try
     End Sub
 
@@ -1092,7 +1095,7 @@ Public Class HKB_Capture_Class
                     Case "p"
                         m_keyWords = m_value
                     Case "url"
-                        m_keyWords = m_value.Substring(0, m_value.IndexOf("/") - 1)
+                        m_keyWords = m_value.Substring(0, m_value.IndexOf("/"))
                     Case "ei"
                         m_ei = m_value
                 End Select

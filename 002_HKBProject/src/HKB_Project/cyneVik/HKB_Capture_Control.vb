@@ -570,7 +570,7 @@ Namespace HKB_Project.cyneVik
 
                 ' Try to extract any Parameter Values in the URL
                 ' Parse out the QueryString Values
-                Dim myQuery = HttpUtility.ParseQueryString(RawData)
+                Dim myQuery = HttpUtility.ParseQueryString(RawData.Substring(RawData.IndexOf("?") + 1))
 
                 ' Verify if this is an ad words input
                 If myQuery.HasKeys Then
@@ -1181,7 +1181,7 @@ Namespace HKB_Project.cyneVik
 
                 Case "www.smarter.com"
                     Dim record_updateSearchEngineLandingCount_Proc As New HKB_Capture_Update_LandingCount_Proc()
-                    record_updateSearchEngineLandingCount_Proc.update_SearchEngine_Landing_Count(file, root, "other")
+                    record_updateSearchEngineLandingCount_Proc.update_SearchEngine_Landing_Count(file, root, "other.com")
                     ''Record landing page data and count
                     ''Record the Keywords used to land on the page
                     m_Url_Set = True
@@ -1227,7 +1227,7 @@ Namespace HKB_Project.cyneVik
                 ' Google DoubleClick Section
                 Case "googleads.g.doubleclick.net"
                     Dim record_updateSearchEngineLandingCount_Proc As New HKB_Capture_Update_LandingCount_Proc()
-                    record_updateSearchEngineLandingCount_Proc.update_SearchEngine_Landing_Count(file, root, "doubleclick.net")
+                    record_updateSearchEngineLandingCount_Proc.update_SearchEngine_Landing_Count(file, root, "doubleclick.com")
                     ''Record landing page data and count
                     ''Record the Keywords used to land on the page
                     m_Url_Set = True

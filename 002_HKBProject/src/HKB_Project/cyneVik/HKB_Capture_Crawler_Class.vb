@@ -273,10 +273,10 @@ Public Class HKB_Capture_Crawler_Class
             Dim rootObject As New SearchCrawlerData
             rootObject.Version = "2.0.0"
 
-            ' The upper bound 14 gives 15 slots, indices 0 to 14, and all of them are filled
+            ' The upper bound 16 gives 17 slots, indices 0 to 16, and all of them are filled
             ' below. Adding an engine means raising the bound, or the extra assignment throws
             ' IndexOutOfRangeException.
-            Dim MySearchBotArray(14) As SearchCrawlerDataSearchCrawler
+            Dim MySearchBotArray(16) As SearchCrawlerDataSearchCrawler
 
             Dim MySearchBot_Item1 As New SearchCrawlerDataSearchCrawler
             MySearchBot_Item1.Name = "alexa.com"
@@ -339,11 +339,16 @@ Public Class HKB_Capture_Crawler_Class
             Dim MySearchBot_Item15 As New SearchCrawlerDataSearchCrawler
             MySearchBot_Item15.Name = "yellowpages.com"
             MySearchBot_Item15.Count = 0
+            Dim MySearchBot_Item16 As New SearchCrawlerDataSearchCrawler
+            MySearchBot_Item16.Name = "exalead.com"
+            MySearchBot_Item16.Count = 0
+            Dim MySearchBot_Item17 As New SearchCrawlerDataSearchCrawler
+            MySearchBot_Item17.Name = "shopwiki.com"
+            MySearchBot_Item17.Count = 0
 
             ' The slot order, which is the order in the file, is alphabetical by Name. The Item
-            ' numbers in the variable names do not follow it. The 15 Names here are the keys the
-            ' detection branches pass to update_Crawler_Count. "exalead.com" and "shopwiki.com"
-            ' are passed there but are not among them.
+            ' numbers in the variable names do not follow it. The 17 Names here are the keys the
+            ' detection branches pass to update_Crawler_Count.
             MySearchBotArray(0) = MySearchBot_Item1
             MySearchBotArray(1) = MySearchBot_Item2
             MySearchBotArray(2) = MySearchBot_Item7
@@ -359,6 +364,8 @@ Public Class HKB_Capture_Crawler_Class
             MySearchBotArray(12) = MySearchBot_Item5
             MySearchBotArray(13) = MySearchBot_Item6
             MySearchBotArray(14) = MySearchBot_Item15
+            MySearchBotArray(15) = MySearchBot_Item16
+            MySearchBotArray(16) = MySearchBot_Item17
 
             rootObject.SearchCrawler = MySearchBotArray
 
@@ -989,7 +996,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 1
-            Search_Bot_Record_Item1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item2 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item2
@@ -1006,7 +1014,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item2.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item2.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item11 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item11
@@ -1023,7 +1032,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item11.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item11.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item12 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item12
@@ -1040,7 +1050,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item12.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item12.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item4 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item4
@@ -1057,7 +1068,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item4.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item4.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item5 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item5
@@ -1074,7 +1086,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item5.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item5.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item6 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item6
@@ -1091,7 +1104,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item6.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item6.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item18 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item18
@@ -1108,7 +1122,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item18.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item18.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item28 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item28
@@ -1125,7 +1140,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item28.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item28.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item29 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item29
@@ -1142,7 +1158,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item29.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item29.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item3 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item3
@@ -1159,7 +1176,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item3.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item3.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item16 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item16
@@ -1176,7 +1194,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item16.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item16.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item17 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item17
@@ -1193,7 +1212,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item17.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item17.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item19 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item19
@@ -1210,7 +1230,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item19.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item19.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item31 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item31
@@ -1227,7 +1248,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item31.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item31.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item32 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item32
@@ -1244,7 +1266,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item32.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item32.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item33 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item33
@@ -1261,7 +1284,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item33.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item33.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item20 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item20
@@ -1278,7 +1302,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item20.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item20.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item5_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item5_1
@@ -1295,7 +1320,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item5_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item5_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item6_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item6_1
@@ -1312,7 +1338,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item6_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item6_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item8_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item8_1
@@ -1329,7 +1356,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item8_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item8_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item9_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item9_1
@@ -1346,7 +1374,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item9_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item9_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item10_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item10_1
@@ -1363,7 +1392,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item10_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item10_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item11_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item11_1
@@ -1380,7 +1410,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item11_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item11_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item12_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item12_1
@@ -1397,7 +1428,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item12_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item12_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item13_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item13_1
@@ -1414,7 +1446,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item13_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item13_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item14_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item14_1
@@ -1431,7 +1464,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item14_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item14_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item15_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item15_1
@@ -1448,7 +1482,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item15_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item15_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item16_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item16_1
@@ -1465,7 +1500,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item16_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item16_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item17_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item17_1
@@ -1482,7 +1518,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item17_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item17_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item19_1 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item19_1
@@ -1499,7 +1536,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item19_1.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item19_1.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item22 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item22
@@ -1516,7 +1554,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item22.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item22.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item23 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item23
@@ -1533,7 +1572,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item23.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item23.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             Dim Search_Bot_Record_Item24 As New SearchBot_Record_DataSearchbot_Record
             With Search_Bot_Record_Item24
@@ -1550,7 +1590,8 @@ Public Class HKB_Capture_Crawler_Class
             Bot_Visit.Visit_Date = myDate
             Bot_Visit.Visit_Time = myTime
             Bot_Visit.PageCount = 0
-            Search_Bot_Record_Item24.Bot_VisitData = Bot_VisitArray
+            Search_Bot_Record_Item24.Bot_VisitData = {Bot_Visit}
+            Bot_Visit = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' The slot order here is the order in the file. Several records share the Bot_Name
             ' "Google" or "Yahoo" and differ only in Bot_NameVersion.
@@ -1721,9 +1762,6 @@ Public Class HKB_Capture_Crawler_Class
                 myAddCrawlerData.update_RampartJournal(m_Raw_Data_Encoded, Item_AgentName, Item_Source_IPAddress,
                                                        Item_Country, Item_Type, Item_Notes)
 
-                Dim myIsSuspectedCrawlerData As New HKB_Capture_Crawler_Update_Rampart_Journal_Proc
-                myIsSuspectedCrawlerData.update_RampartJournal(m_Raw_Data_Encoded, Item_AgentName, Item_Source_IPAddress,
-                                                       Item_Country, Item_Type, Item_Notes)
             End If
 
             If serviceReader IsNot Nothing Then serviceReader.Close()
@@ -1780,10 +1818,10 @@ Public Class HKB_Capture_Crawler_Class
             ' lower-cased. It is passed on as the raw data for blacklist journal entries.
             ' m_RawData_Decoded is URL-decoded in its original case. Every pattern test, every
             ' journal and record write, and the blacklist comparison use this decoded form.
-            m_RawData_Encoded = myContext.Request.ServerVariables("http_user_agent").ToLower()
+            m_RawData_Encoded = (myContext.Request.ServerVariables("http_user_agent") & "").ToLower()
             ' UrlDecode turns "+" into a space and "%XX" escapes into characters. A header sent as
             ' "A+B" is therefore seen as "A B" by all pattern and blacklist checks.
-            m_RawData_Decoded = myContext.Server.UrlDecode(myContext.Request.ServerVariables("http_user_agent"))
+            m_RawData_Decoded = myContext.Server.UrlDecode(myContext.Request.ServerVariables("http_user_agent") & "")
             ' UserHostAddress is the address of the immediate peer. Behind a proxy or load
             ' balancer, that is the proxy's address.
             m_Source_IPAddress = myContext.Request.UserHostAddress.ToString()
@@ -1926,14 +1964,12 @@ Public Class HKB_Capture_Crawler_Class
                 Return SaveResults
             End If
 
-            ' The pattern is the full text "ask jeeves/teoma"; the slash is literal. The
-            ' NameVersion recorded is "Ask Jeeves", while the seeded record uses "Ask
-            ' Jeeves/Teoma".
+            ' The pattern is the full text "ask jeeves/teoma"; the slash is literal.
             If Regex.IsMatch(m_RawData_Decoded, "ask jeeves/teoma", RegexOptions.IgnoreCase) Then
                 'Add to journel
                 'Add to searchbotrecord
                 m_SearchBot_Name = "Ask"
-                m_SearchBot_NameVersion = "Ask Jeeves"
+                m_SearchBot_NameVersion = "Ask Jeeves/Teoma"
                 m_SearchBot_Version = "2.1"
 
                 Dim myregex As New Regex("([0-9].[0-9])", RegexOptions.IgnoreCase)
@@ -2114,8 +2150,6 @@ Public Class HKB_Capture_Crawler_Class
                 Return SaveResults
             End If
 
-            ' The count key "exalead.com" is not one of the 15 names seeded by
-            ' make_CrawlerCount_XMLFile.
             If Regex.IsMatch(m_RawData_Decoded, "exabot", RegexOptions.IgnoreCase) Then
                 'Add to journel
                 'Add to searchbotrecord
@@ -2398,9 +2432,8 @@ Public Class HKB_Capture_Crawler_Class
                 'Add to journel
                 'Add to searchbotrecord
                 m_SearchBot_Name = "Google"
-                ' The NameVersion recorded, "Google-Sitemaps", differs from the seeded record's
-                ' "GoogleBot-Sitemaps". The pattern tested is "google-sitemaps".
-                m_SearchBot_NameVersion = "Google-Sitemaps"
+                ' The pattern tested is "google-sitemaps".
+                m_SearchBot_NameVersion = "GoogleBot-Sitemaps"
 
                 Dim myregex As New Regex("([0-9].[0-9])", RegexOptions.IgnoreCase)
                 Dim mycollection As MatchCollection = myregex.Matches(m_RawData_Decoded)
@@ -3776,8 +3809,6 @@ Public Class HKB_Capture_Crawler_Class
             End If
 
 
-            ' The count key "shopwiki.com" is not one of the seeded names. The recorded name
-            ' "Shopwiki Store" also differs from the seeded "Shopwiki".
             If Regex.IsMatch(m_RawData_Decoded, "shopwiki", RegexOptions.IgnoreCase) Then
                 'Add to journel
                 'Add to searchbotrecord
@@ -3845,14 +3876,14 @@ Public Class HKB_Capture_Crawler_Class
                 'Block the Request with 500 Internal Server Error
                 myContext.Response.Status = "500 Internal Server Error"
                 myContext.Response.Write(myContext.Response.Status)
-                ' Response.End ends the request by throwing ThreadAbortException. The Flush and
-                ' Return after it never run. The body the client gets is the status text written
-                ' just above, so a blocked Java-based agent receives "500 Internal Server Error"
-                ' as both status and content.
+                ' Response.End ends the request. Where it does not throw ThreadAbortException
+                ' (Mono), the Return below tells the caller to record nothing more. The body the
+                ' client gets is the status text written just above, so a blocked Java-based agent
+                ' receives "500 Internal Server Error" as both status and content.
                 myContext.Response.End()
                 myContext.Response.Flush()
 
-                Return SaveResults
+                Return True
             End If
 
             ' A length of 0 or 1 counts as blank. This runs after the Java test and before the
@@ -3875,12 +3906,12 @@ Public Class HKB_Capture_Crawler_Class
                 'Block the Request with 500 Internal Server Error
                 myContext.Response.Status = "500 Internal Server Error"
                 myContext.Response.Write(myContext.Response.Status)
-                ' As in the Java branch, Response.End throws, so the lines after it do not run.
-                ' The Catch below leaves this out of the error log because RampartBI is True.
+                ' As in the Java branch, Response.End ends the request. Where it throws, the Catch
+                ' below leaves this out of the error log because RampartBI is True.
                 myContext.Response.End()
                 myContext.Response.Flush()
 
-                Return SaveResults
+                Return True
             End If
 
 
@@ -3898,10 +3929,10 @@ Public Class HKB_Capture_Crawler_Class
                 'Block the Request with 500 Internal Server Error
                 myContext.Response.Status = "500 Internal Server Error"
                 myContext.Response.Write(myContext.Response.Status)
-                ' Response.End throws here as well, and the Return after it is not reached.
+                ' Response.End ends the request here as well.
                 myContext.Response.End()
                 myContext.Response.Flush()
-                Return SaveResults
+                Return True
             End If
 
         Catch ex As Exception

@@ -303,7 +303,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 1
-            _Alexa_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Alexa_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' AOL:
             Dim _AOL_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -321,7 +322,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _AOL_Rec.Bot_VisitData = _BotVisitData_Collection
+            _AOL_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Ask:
             Dim _Ask_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -339,7 +341,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Ask_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Ask_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Baidu:
             Dim _Baidu_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -357,7 +360,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Baidu_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Baidu_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' cuil:
             Dim _cuil_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -375,7 +379,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _cuil_Rec.Bot_VisitData = _BotVisitData_Collection
+            _cuil_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Entireweb:
             Dim _Entireweb_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -393,7 +398,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Entireweb_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Entireweb_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Exalead:
             Dim _Exalead_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -411,7 +417,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Exalead_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Exalead_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Excite:
             Dim _Excite_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -429,7 +436,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Excite_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Excite_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Gigablast:
             Dim _Gigablast_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -447,7 +455,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Gigablast_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Gigablast_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Google - Add Sense:
             Dim _Google_AddSense_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -465,7 +474,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Google_AddSense_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Google_AddSense_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Google - Google Image:
             Dim _Google_GoogleImage_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -483,7 +493,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Google_GoogleImage_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Google_GoogleImage_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Google - GoogleBot Sitemaps:
             Dim _Google_Sitemaps_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -501,7 +512,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Google_Sitemaps_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Google_Sitemaps_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Google - GoogleBot Mobile:
             Dim _Google_GoogleBotMobile_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -519,7 +531,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Google_GoogleBotMobile_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Google_GoogleBotMobile_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Google - GoogleBot:
             Dim _Google_GoogleBot_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -537,7 +550,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Google_GoogleBot_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Google_GoogleBot_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Bing - MSNBot:
             Dim _Bing_MSNBot_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -555,7 +569,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Bing_MSNBot_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Bing_MSNBot_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Bing - MSNBot Media:
             Dim _Bing_MSNBotMedia_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -573,7 +588,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Bing_MSNBotMedia_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Bing_MSNBotMedia_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Bing - MSNBot Products:
             Dim _Bing_MSNBotProducts_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -591,7 +607,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Bing_MSNBotProducts_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Bing_MSNBotProducts_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' SearchMe:
             Dim _SearchMe_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -609,7 +626,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _SearchMe_Rec.Bot_VisitData = _BotVisitData_Collection
+            _SearchMe_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Shopwiki:
             Dim _Shopwiki_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -627,7 +645,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Shopwiki_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Shopwiki_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Sogou:
             Dim _Sogou_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -645,7 +664,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Sogou_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Sogou_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Soso:
             Dim _Soso_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -663,7 +683,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Soso_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Soso_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Yahoo - AdCrawler:
             Dim _Yahoo_AdCrawler_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -681,7 +702,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Yahoo_AdCrawler_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Yahoo_AdCrawler_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Yahoo - Yahoo! Slurp:
             Dim _Yahoo_YahooSlurp_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -699,7 +721,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Yahoo_YahooSlurp_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Yahoo_YahooSlurp_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Yahoo - Yahoo! DE Slurp:
             Dim _Yahoo_YahooDESlurp_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -717,7 +740,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Yahoo_YahooDESlurp_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Yahoo_YahooDESlurp_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Yahoo - Y!J-SRD:
             Dim _Yahoo_YjSrd_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -735,7 +759,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Yahoo_YjSrd_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Yahoo_YjSrd_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Yahoo - Y!J-BSC:
             Dim _Yahoo_YjBsc_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -753,7 +778,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Yahoo_YjBsc_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Yahoo_YjBsc_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Yahoo - Y!J-MBS:
             Dim _Yahoo_YjMbs_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -771,7 +797,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Yahoo_YjMbs_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Yahoo_YjMbs_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Yahoo - Yahoo! Slurp China:
             Dim _Yahoo_SlurpChina_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -789,7 +816,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Yahoo_SlurpChina_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Yahoo_SlurpChina_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Yahoo - Yahoo SearchMonkey:
             Dim _Yahoo_SearchMonkey_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -807,7 +835,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Yahoo_SearchMonkey_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Yahoo_SearchMonkey_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Yahoo Blogs:
             Dim _Yahoo_YahooBlogs_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -825,7 +854,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Yahoo_YahooBlogs_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Yahoo_YahooBlogs_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Yahoo Web Seeker RSS:
             Dim _Yahoo_FeedSeeker_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -843,7 +873,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Yahoo_FeedSeeker_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Yahoo_FeedSeeker_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' FAST:
             Dim _FAST_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -861,7 +892,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _FAST_Rec.Bot_VisitData = _BotVisitData_Collection
+            _FAST_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Yandex:
             Dim _Yandex_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -879,7 +911,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _Yandex_Rec.Bot_VisitData = _BotVisitData_Collection
+            _Yandex_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Yandex Media:
             Dim _YandexImages_Rec As New SearchBot_Record_DataSearchbot_Record
@@ -897,7 +930,8 @@ Public Class HKB_Crawlers_Class
             _BotVisitData.Visit_Date = _curdate
             _BotVisitData.Visit_Time = _curTime
             _BotVisitData.PageCount = 0
-            _YandexImages_Rec.Bot_VisitData = _BotVisitData_Collection
+            _YandexImages_Rec.Bot_VisitData = {_BotVisitData}
+            _BotVisitData = New SearchBot_Record_DataSearchbot_RecordBot_VisitData
 
             ' Put them all together...
             Dim _ArrayList(33) As SearchBot_Record_DataSearchbot_Record
@@ -1453,9 +1487,17 @@ Public Class HKB_Crawlers_Class
             _yellowpages.Name = "yellowpages.com"
             _yellowpages.Count = 0
 
+            Dim _exalead As New SearchCrawlerDataSearchCrawler
+            _exalead.Name = "exalead.com"
+            _exalead.Count = 0
+
+            Dim _shopwiki As New SearchCrawlerDataSearchCrawler
+            _shopwiki.Name = "shopwiki.com"
+            _shopwiki.Count = 0
+
             '  Insert the record data into the Array List:...
-            Dim _ArrayList(14) As SearchCrawlerDataSearchCrawler
-            ' An upper bound of 14 gives 15 slots, matching the 15 counters above.
+            Dim _ArrayList(16) As SearchCrawlerDataSearchCrawler
+            ' An upper bound of 16 gives 17 slots, matching the 17 counters above.
             _ArrayList(0) = _alexa
             _ArrayList(1) = _ask
             _ArrayList(2) = _aol
@@ -1471,6 +1513,8 @@ Public Class HKB_Crawlers_Class
             _ArrayList(12) = _yahoo
             _ArrayList(13) = _yandex
             _ArrayList(14) = _yellowpages
+            _ArrayList(15) = _exalead
+            _ArrayList(16) = _shopwiki
             _SearchCrawler_Collection.SearchCrawler = _ArrayList
 
             '  Make Serializer, deserializer, then write the data out to the XMLdocument document...

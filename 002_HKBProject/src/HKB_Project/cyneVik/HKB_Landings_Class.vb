@@ -1045,6 +1045,10 @@ Public Class HKB_Landings_Class
             m_searchEngine16.Name = "yellowpages.com"
             m_searchEngine16.Count = CStr(0)
 
+            Dim m_searchEngine17 As New SearchCountDataSearchEngine()
+            m_searchEngine17.Name = "exalead.com"
+            m_searchEngine17.Count = CStr(0)
+
             ' Listed in alphabetical order of Name; the total in get_TotalLanding_Count does not
             ' depend on the order.
             m_SearchEngine = New SearchCountDataSearchEngine() {m_searchEngine1, _
@@ -1062,7 +1066,8 @@ Public Class HKB_Landings_Class
                                                                 m_searchEngine13, _
                                                                 m_searchEngine14, _
                                                                 m_searchEngine15, _
-                                                                m_searchEngine16}
+                                                                m_searchEngine16, _
+                                                                m_searchEngine17}
 
             m_LandingCountData.SearchEngine = m_SearchEngine
 
