@@ -76,6 +76,31 @@ Public Class SiteHost
         End Using
     End Function
 
+    ''' <summary>
+    ''' A data file of App_Data/HKB once it satisfies the condition: the site writes its files on
+    ''' threads of its own, after the answer. Gives up after a minute and returns what is there.
+    ''' </summary>
+    Public Function Data(file As String, Optional condition As Func(Of XDocument, Boolean) = Nothing) As XDocument
+        Dim doc As XDocument = Nothing
+        For i As Integer = 1 To 240
+            Try
+                doc = XDocument.Load(Path.Combine(SiteDir, "App_Data", "HKB", file))
+                If condition Is Nothing OrElse condition(doc) Then Return doc
+            Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is Xml.XmlException
+            End Try
+            Threading.Thread.Sleep(250)
+        Next
+        Return doc
+    End Function
+
+    ''' <summary>Requests a page as a visitor with this agent, referrer and cookies would.</summary>
+    Public Function Visit(client As HttpClient, page As String, agent As String, Optional referrer As String = Nothing) As HttpResponseMessage
+        Dim request As New HttpRequestMessage(HttpMethod.Get, page)
+        If agent IsNot Nothing Then request.Headers.TryAddWithoutValidation("User-Agent", agent)
+        If referrer IsNot Nothing Then request.Headers.Referrer = New Uri(referrer)
+        Return client.SendAsync(request).Result
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Process.Start("kill", "-TERM " & host.Id).WaitForExit()
         host.WaitForExit(20000)

@@ -83,6 +83,9 @@ Public Class HKB_Capture_Browser_Class
                 ' The journal gets the user agent exactly as it arrived, with the full address and
                 ' the client IP.
                 browser_journal.add_BrowserJournal_Element(m_ClientBrowserCode, un_decoded_string, myUserHostAddress)
+                ' The session's record of visited pages is kept in BrowserRecord.xml.
+                Dim browser_record As New HKB_Capture_Browser_Update_Browser_Journal_Proc
+                browser_record.update_BrowserRecord_XML(un_decoded_string)
             End If
         Catch ex As Exception
             record_BrowserCaptureClass_Error(ex.Message.ToString, ex.StackTrace.ToString)

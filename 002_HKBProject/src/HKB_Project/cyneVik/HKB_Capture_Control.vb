@@ -525,6 +525,9 @@ Namespace HKB_Project.cyneVik
                         ' Lookups on a parsed query ignore case, so "CLID=x" matches too. A
                         ' repeated key comes back joined with commas: "clid=a&clid=b" gives "a,b".
                         m_Variable_Value = myQuery("clid")
+                        ' The records folder and files are made first on a new site.
+                        Dim record_Capture_Class As New HKB_Capture_Class
+                        record_Capture_Class.Check_For_FilesAndFolders()
                         Dim record_updateBacklinkRecord_Journal_Proc As New HKB_Capture_Update_Backlink_Record_Proc()
                         record_updateBacklinkRecord_Journal_Proc.update_BacklinkRecord_Journal_XML(UrlReferrer, LandingPage, m_Variable_Name, m_Variable_Value)
                         record_updateBacklinkRecord_Journal_Proc = Nothing
@@ -1102,7 +1105,7 @@ Namespace HKB_Project.cyneVik
                     m_Url_Set = True
                     record_Capture_Class.ExtractKeyWords_Yahoo(SearchParameters, SearchEngine, uri, m_Referrer_Url_Stripped_Decoded, Current_Referer)
 
-                Case "yahoo.com", "www.yahoo.com", "search.yaho.com", "ar.search.yahoo.com", "au.search.yahoo.com", "br.search.yahoo.com", _
+                Case "yahoo.com", "www.yahoo.com", "search.yahoo.com", "ar.search.yahoo.com", "au.search.yahoo.com", "br.search.yahoo.com", _
                     "ca.search.yahoo.com", "cn.search.yahoo.com", "de.search.yahoo.com", _
                     "dk.search.yahoo.com", "es.search.yahoo.com", "fr.search.yahoo.com", _
                     "hk.search.yahoo.com", "yahoo.co.jp", "kr.search.yahoo.com", _

@@ -3876,14 +3876,14 @@ Public Class HKB_Capture_Crawler_Class
                 'Block the Request with 500 Internal Server Error
                 myContext.Response.Status = "500 Internal Server Error"
                 myContext.Response.Write(myContext.Response.Status)
-                ' Response.End ends the request. Where it does not throw ThreadAbortException
-                ' (Mono), the Return below tells the caller to record nothing more. The body the
-                ' client gets is the status text written just above, so a blocked Java-based agent
-                ' receives "500 Internal Server Error" as both status and content.
+                ' Response.End ends the request by throwing ThreadAbortException (on Mono the
+                ' Flush after it throws instead). The body the client gets is the status text
+                ' written just above, so a blocked Java-based agent receives "500 Internal Server
+                ' Error" as both status and content.
                 myContext.Response.End()
                 myContext.Response.Flush()
 
-                Return True
+                Return SaveResults
             End If
 
             ' A length of 0 or 1 counts as blank. This runs after the Java test and before the
@@ -3906,12 +3906,12 @@ Public Class HKB_Capture_Crawler_Class
                 'Block the Request with 500 Internal Server Error
                 myContext.Response.Status = "500 Internal Server Error"
                 myContext.Response.Write(myContext.Response.Status)
-                ' As in the Java branch, Response.End ends the request. Where it throws, the Catch
+                ' As in the Java branch, the lines after Response.End do not complete. The Catch
                 ' below leaves this out of the error log because RampartBI is True.
                 myContext.Response.End()
                 myContext.Response.Flush()
 
-                Return True
+                Return SaveResults
             End If
 
 
@@ -3929,10 +3929,10 @@ Public Class HKB_Capture_Crawler_Class
                 'Block the Request with 500 Internal Server Error
                 myContext.Response.Status = "500 Internal Server Error"
                 myContext.Response.Write(myContext.Response.Status)
-                ' Response.End ends the request here as well.
+                ' Response.End throws here as well, and the Return after it is not reached.
                 myContext.Response.End()
                 myContext.Response.Flush()
-                Return True
+                Return SaveResults
             End If
 
         Catch ex As Exception
@@ -3947,10 +3947,10 @@ Public Class HKB_Capture_Crawler_Class
             End If
         End Try
         ' Every recognised crawler branch returns True from inside the Try. This line is reached
-        ' only when no pattern matched and no block applied, or when an exception other than the
-        ' abort was caught. In those cases SaveResults is still False, so an ordinary browser
-        ' visit yields False.
-        Return SaveResults
+        ' when no pattern matched and no block applied, when an exception other than the abort was
+        ' caught, or after a block where Response.End does not abort (Mono): a blocked agent
+        ' yields True, so nothing more is recorded for it, and an ordinary browser visit False.
+        Return SaveResults OrElse RampartBI
     End Function
 
     ''' <summary>
