@@ -7,6 +7,7 @@ port=${1:-8080}
 site=$(cd "${2:-$here/../site}" && pwd)
 fcgi=$((port + 1000))
 run=$(mktemp -d)
+chmod 755 "$run"  # nginx workers (nobody, when started as root) keep large request bodies here
 sed -e "s|@PORT@|$port|g" -e "s|@FCGI@|$fcgi|g" -e "s|@SITE@|$site|g" -e "s|@RUN@|$run|g" "$here/nginx.conf.in" > "$run/nginx.conf"
 export MONO_IOMAP=all
 fastcgi-mono-server4 /applications=/:"$site"/ /socket=tcp:127.0.0.1:$fcgi > "$run/mono.log" 2>&1 &
