@@ -124,7 +124,7 @@ Namespace System.Web.UI.DataVisualization.Charting
                 max = Math.Max(max, sp.Value.YValues(0))
             Next
             Dim palette() As Color = {Color.SteelBlue, Color.Orange, Color.SeaGreen, Color.Crimson, Color.MediumPurple, Color.Goldenrod}
-            Using bmp As New Bitmap(w, h), g As Graphics = Graphics.FromImage(bmp)
+            Using bmp As New Bitmap(w, h), g As Graphics = Graphics.FromImage(bmp), defaultFont As New Font("Arial", 10)
                 If AntiAliasing <> AntiAliasingStyles.None Then g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 g.Clear(If(BackColor.IsEmpty, Color.White, BackColor))
                 Dim area As New Rectangle(40, 20, w - 60, h - 70)
@@ -154,15 +154,16 @@ Namespace System.Web.UI.DataVisualization.Charting
                     End Using
                     Dim text As String = If(s.IsValueShownAsLabel, p.YValues(0).ToString(), p.Label)
                     If Not String.IsNullOrEmpty(text) Then
-                        Using f As Font = If(s.Font, New Font("Arial", 9)), b As New SolidBrush(If(p.LabelForeColor.IsEmpty, Color.Black, p.LabelForeColor))
-                            g.DrawString(text, f, b, rect.Left, Math.Max(rect.Top - 14, 0))
+                        ' The series' font belongs to the caller, who may share it, so it is not disposed here.
+                        Using b As New SolidBrush(If(p.LabelForeColor.IsEmpty, Color.Black, p.LabelForeColor))
+                            g.DrawString(text, If(s.Font, defaultFont), b, rect.Left, Math.Max(rect.Top - 14, 0))
                         End Using
                     End If
                 Next
                 Dim y As Single = h - 40
                 For Each t As Title In Titles
-                    Using f As Font = If(t.Font, New Font("Arial", 12)), b As New SolidBrush(If(t.ForeColor.IsEmpty, Color.Black, t.ForeColor))
-                        g.DrawString(t.Text, f, b, 10, y)
+                    Using b As New SolidBrush(If(t.ForeColor.IsEmpty, Color.Black, t.ForeColor))
+                        g.DrawString(t.Text, If(t.Font, defaultFont), b, 10, y)
                     End Using
                     y -= 20
                 Next

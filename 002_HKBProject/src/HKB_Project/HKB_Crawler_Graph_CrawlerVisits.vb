@@ -32,7 +32,7 @@ Public Class HKB_Crawler_Graph_CrawlerVisits
 
             ' This must point to the same file as Front_Image_URL, or the page will show an image
             ' this method never writes. Change both together.
-            Dim Image_Location As String = HttpContext.Current.Server.MapPath("~\cyneVik\HKB\images\HKB_CrawlerCount_BarGraph.png")
+            Dim Image_Location As String = HttpContext.Current.Server.MapPath("~/cyneVik/HKB/images/HKB_CrawlerCount_BarGraph.png")
 
             Dim Font_Title As New Drawing.Font("Arial", 15, FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte), False)
             Dim Font_Label As New Drawing.Font("Arial", 12, FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte), False)

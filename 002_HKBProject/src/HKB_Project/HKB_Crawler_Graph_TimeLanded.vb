@@ -25,9 +25,9 @@ Public Class HKB_Crawler_Graph_TimeLanded
     Public Function Draw_Crawler_TimeLanded_MultiSeries(ByVal Control_ID As String) As String
 
         ' Physical path for SaveImage. Each call overwrites this same file.
-        Dim chartfilepath As String = HttpContext.Current.Server.MapPath("~\cyneVik\HKB\images\HKB_CrawlerCount_TimeGraph.png")
+        Dim chartfilepath As String = HttpContext.Current.Server.MapPath("~/cyneVik/HKB/images/HKB_CrawlerCount_TimeGraph.png")
         ' Same file as chartfilepath, in app-relative form. The two strings must name one file.
-        Dim cahrtfilePath_Web = "~\cyneVik\HKB\images\HKB_CrawlerCount_TimeGraph.png"
+        Dim cahrtfilePath_Web = "~/cyneVik/HKB/images/HKB_CrawlerCount_TimeGraph.png"
 
         Try
             Dim m_Count As Integer = 0

@@ -121,7 +121,8 @@ Public Class HKB_Crawler_Report_Statistics_All
                     Dim index As Integer = s.IndexOf("/")
                     If index > 1 Then s = s.Substring(index)
 
-                    For j As Integer = 0 To VisitData_Index_Array.GetUpperBound(0) - 1 Step 1
+                    Dim j As Integer
+                    For j = 0 To VisitData_Index_Array.GetUpperBound(0) - 1 Step 1
 
                         If (0 = String.Compare(VisitData_Index_Array(j).LandingPage, s, True) And
                             0 = String.Compare(VisitData_Index_Array(j).RawData, VisitData(m).RawData, True)) Then
@@ -138,7 +139,11 @@ Public Class HKB_Crawler_Report_Statistics_All
 
                             Exit For
 
-                        Else
+                        End If
+                    Next
+
+                    ' A visit that matched no entry above is a new entry, in its own slot.
+                    If j > VisitData_Index_Array.GetUpperBound(0) - 1 Then
 
                             VisitData_Index_Array(m) = New structure_CrawlerStatisitcs_VisitData()
                             VisitData_Index_Array(m).LandingPage = s
@@ -150,8 +155,7 @@ Public Class HKB_Crawler_Report_Statistics_All
                             VisitData_Index_Array(m).VisitDate = VisitData(m).Visit_Date
                             VisitData_Index_Array(m).VisitTime = VisitData(m).Visit_Time
 
-                        End If
-                    Next
+                    End If
 
                 Next
                 ' ReDim without Preserve makes a fresh array for each crawler, so every crls entry

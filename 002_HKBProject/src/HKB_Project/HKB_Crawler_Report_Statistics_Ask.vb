@@ -162,16 +162,14 @@ Public Class HKB_Crawler_Report_Statistics_Ask
                     Bot_VisitData = m_SearchbotRecord(i).Bot_VisitData
 
 
-                    ' Visits are copied only when a record has at least 3 of them. Otherwise the
-                    ' entry's Bot_VisitData is left unset.
-                    m_CounterVisitData = Bot_VisitData.Length - 1
+                    ' Every visit of the record is copied.
+                    m_CounterVisitData = Bot_VisitData.Length
                     '----------------------
-                    If m_CounterVisitData > 1 Then
+                    If m_CounterVisitData > 0 Then
 
 
 
-                        ' With 4 visits, m_CounterVisitData is 3, so this array holds slots 0 to 2
-                        ' and the loop reads visits 0 to 2.
+                        ' With 4 visits, m_CounterVisitData is 4 and the loop reads visits 0 to 3.
                         Dim crls_VisitData(0 To m_CounterVisitData - 1) As structure_CrawlerStatisitcs_Ask_VisitData
 
                         Dim m_VD As Integer
@@ -221,8 +219,9 @@ Public Class HKB_Crawler_Report_Statistics_Ask
 
                                 End If
 
-                                ' Runs for each k checked without a match, writing this visit into
-                                ' slot m_VD with the PageCount taken from the log.
+                            Next k
+                            ' A visit that matched no earlier slot is stored in slot m_VD with the log's own PageCount.
+                            If k > crls_VisitData.GetUpperBound(0) - 1 Then
                                 crls_VisitData(m_VD) = New structure_CrawlerStatisitcs_Ask_VisitData
                                 crls_VisitData(m_VD).LandingPage = m_LandingPageName
                                 crls_VisitData(m_VD).PageCount = Bot_VisitData(m_VD).PageCount
@@ -230,8 +229,7 @@ Public Class HKB_Crawler_Report_Statistics_Ask
                                 crls_VisitData(m_VD).SourceIPAddress = Bot_VisitData(m_VD).Source_IPAddress
                                 crls_VisitData(m_VD).VisitDate = Bot_VisitData(m_VD).Visit_Date
                                 crls_VisitData(m_VD).VisitTime = Bot_VisitData(m_VD).Visit_Time
-
-                            Next k
+                            End If
 
                         Next m_VD
                         '----------------------

@@ -159,14 +159,12 @@ Public Class HKB_Crawler_Report_Statistics_Bing
                     Bot_VisitData = m_SearchbotRecord(i).Bot_VisitData
 
 
-                    ' Visits are copied only when a record has 3 or more. Fewer leaves the entry's
-                    ' Bot_VisitData unset.
-                    m_CounterVisitData = Bot_VisitData.Length - 1
+                    ' Every visit of the record is copied.
+                    m_CounterVisitData = Bot_VisitData.Length
 
-                    If m_CounterVisitData > 1 Then
+                    If m_CounterVisitData > 0 Then
 
-                        ' With 4 visits, m_CounterVisitData is 3, giving slots 0 to 3 while the
-                        ' loop reads visits 0 to 2.
+                        ' With 4 visits, m_CounterVisitData is 4 and the loop reads visits 0 to 3.
                         Dim crls_VisitData(0 To m_CounterVisitData) As structure_CrawlerStatisitcs_Bing_VisitData
 
                         Dim m_VD As Integer
@@ -214,8 +212,9 @@ Public Class HKB_Crawler_Report_Statistics_Bing
 
                                 End If
 
-                                ' Runs for each k checked without a match, storing this visit in
-                                ' slot m_VD with the log's own PageCount.
+                            Next k
+                            ' A visit that matched no earlier slot is stored in slot m_VD with the log's own PageCount.
+                            If k > crls_VisitData.GetUpperBound(0) - 1 Then
                                 crls_VisitData(m_VD) = New structure_CrawlerStatisitcs_Bing_VisitData
                                 crls_VisitData(m_VD).LandingPage = m_LandingPageName
                                 crls_VisitData(m_VD).PageCount = Bot_VisitData(m_VD).PageCount
@@ -223,8 +222,7 @@ Public Class HKB_Crawler_Report_Statistics_Bing
                                 crls_VisitData(m_VD).SourceIPAddress = Bot_VisitData(m_VD).Source_IPAddress
                                 crls_VisitData(m_VD).VisitDate = Bot_VisitData(m_VD).Visit_Date
                                 crls_VisitData(m_VD).VisitTime = Bot_VisitData(m_VD).Visit_Time
-
-                            Next k
+                            End If
 
                         Next m_VD
 

@@ -164,14 +164,12 @@ Public Class HKB_Crawler_Report_Statistics_Yahoo
 
                     Bot_VisitData = m_SearchbotRecord(i).Bot_VisitData
 
-                    ' Visits are copied only when a record has at least 3. Otherwise the entry's
-                    ' Bot_VisitData is not set.
-                    m_CounterVisitData = Bot_VisitData.Length - 1
+                    ' Every visit of the record is copied.
+                    m_CounterVisitData = Bot_VisitData.Length
                     '----------------------
-                    If m_CounterVisitData > 1 Then
+                    If m_CounterVisitData > 0 Then
 
-                        ' With 4 visits, m_CounterVisitData is 3, giving slots 0 to 3 while the
-                        ' loop reads visits 0 to 2.
+                        ' With 4 visits, m_CounterVisitData is 4 and the loop reads visits 0 to 3.
                         Dim crls_VisitData(0 To m_CounterVisitData) As structure_CrawlerStatisitcs_Yahoo_VisitData
 
                         Dim m_VD As Integer
@@ -219,8 +217,9 @@ Public Class HKB_Crawler_Report_Statistics_Yahoo
 
                                 End If
 
-                                ' Runs for each k checked without a match, writing this visit into
-                                ' slot m_VD with the PageCount from the log.
+                            Next k
+                            ' A visit that matched no earlier slot is stored in slot m_VD with the log's own PageCount.
+                            If k > crls_VisitData.GetUpperBound(0) - 1 Then
                                 crls_VisitData(m_VD) = New structure_CrawlerStatisitcs_Yahoo_VisitData
                                 crls_VisitData(m_VD).LandingPage = m_LandingPageName
                                 crls_VisitData(m_VD).PageCount = Bot_VisitData(m_VD).PageCount
@@ -228,8 +227,7 @@ Public Class HKB_Crawler_Report_Statistics_Yahoo
                                 crls_VisitData(m_VD).SourceIPAddress = Bot_VisitData(m_VD).Source_IPAddress
                                 crls_VisitData(m_VD).VisitDate = Bot_VisitData(m_VD).Visit_Date
                                 crls_VisitData(m_VD).VisitTime = Bot_VisitData(m_VD).Visit_Time
-
-                            Next k
+                            End If
 
                         Next m_VD
                         '----------------------

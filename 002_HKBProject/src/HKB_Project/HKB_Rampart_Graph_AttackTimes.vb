@@ -33,7 +33,7 @@ Public Class HKB_Rampart_Graph_AttackTimes
 
             ' Every call overwrites this single file, so all visitors share the chart drawn most
             ' recently.
-            Dim strFilePath As String = HttpContext.Current.Server.MapPath("~\cyneVik\HKB\images\HKB_Rampart_AttackTime.png")
+            Dim strFilePath As String = HttpContext.Current.Server.MapPath("~/cyneVik/HKB/images/HKB_Rampart_AttackTime.png")
             Dim strChartUrl As String = Nothing
 
             ''''''''''''''''''''''''''''''''''''''''''''

@@ -387,8 +387,7 @@ Partial Public Class HKB_Crawler_Report
 
                             ' Declare Objects
                             Dim table_FolderContainerDataContainer As Table
-                            ' Visits are read from index 1, so entry 0 is never shown, and entries
-                            ' with a PageCount of 0 are skipped. A non-null array that has only
+                            ' Entries with a PageCount of 0 are skipped. A non-null array that has only
                             ' those entries leaves the folder empty, without the no-records line.
                             ' Each shown visit gets its own two-row table.
                             Dim tr_FolderContainerDataContainer_Row1 As TableRow

@@ -2705,13 +2705,13 @@ Public Class HKB_Capture_Crawler_Class
                 Return SaveResults
             End If
 
-            ' Counts under "bing.com" and records the NameVersion "bingbot", which has no seeded
-            ' bot record.
+            ' Counts under "bing.com" and is recorded under MSNBot, the seeded record of Microsoft
+            ' Bing's crawler.
             If Regex.IsMatch(m_RawData_Decoded, "bingbot", RegexOptions.IgnoreCase) Then
                 'Add to journel
                 'Add to searchbotrecord
                 m_SearchBot_Name = "Microsoft Bing"
-                m_SearchBot_NameVersion = "bingbot"
+                m_SearchBot_NameVersion = "MSNBot"
 
                 Dim myregex As New Regex("([0-9].[0-9])", RegexOptions.IgnoreCase)
                 Dim mycollection As MatchCollection = myregex.Matches(m_RawData_Decoded)

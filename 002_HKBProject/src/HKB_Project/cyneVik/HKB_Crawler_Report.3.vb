@@ -285,7 +285,7 @@ Partial Public Class HKB_Crawler_Report
             td_CR_SBN_STYLE_1_Report_Container.Controls.Add(panel_All_Folder_Container)
 
             If Not Crawlers_All_Statistics(Ctr).Bot_VisitData Is Nothing Then
-                For dataCtr As Integer = 1 To Crawlers_All_Statistics(Ctr).Bot_VisitData.Length - 1
+                For dataCtr As Integer = 0 To Crawlers_All_Statistics(Ctr).Bot_VisitData.Length - 1
                     If Not Crawlers_All_Statistics(Ctr).Bot_VisitData(dataCtr).PageCount = 0 Then
                         Dim t_All_CrawlerStatistics_Report_Content As Table
                         t_All_CrawlerStatistics_Report_Content = New Table()

@@ -191,7 +191,7 @@ Namespace HKB_Project.cyneVik
 
                 Else
 
-                    For crawleir_Visit_Ctr As Integer = 1 To bot_Control(bot_Next_Ctr).Bot_VisitData.Length - 1
+                    For crawleir_Visit_Ctr As Integer = 0 To bot_Control(bot_Next_Ctr).Bot_VisitData.Length - 1
 
                         If bot_Control(bot_Next_Ctr).Bot_VisitData(crawleir_Visit_Ctr).PageCount <> Nothing Then
 

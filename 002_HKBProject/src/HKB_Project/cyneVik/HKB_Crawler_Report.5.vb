@@ -302,10 +302,8 @@ Partial Public Class HKB_Crawler_Report
                 '*******************************************************************************************
                 '* LOOP THROUGH EACH VISIT RECORD AND CREATE A BOT_VISITDATA NAME TO IMPLEMENT ($ TABLE)
                 '******************************************************************************************
-                For p = 1 To arr_crawlers(i).Bot_VisitData.Length - 1
-                    ' Only entries from index 1 up are rendered, so slot 0 of Bot_VisitData never
-                    ' appears, and an array of length 0 or 1 leaves the folder panel empty.
-                    ' Entries whose PageCount is exactly 0 are skipped as well. A Nothing array
+                For p = 0 To arr_crawlers(i).Bot_VisitData.Length - 1
+                    ' Entries whose PageCount is exactly 0 are skipped. A Nothing array
                     ' takes the placeholder branch above instead.
                     If Not arr_crawlers(i).Bot_VisitData(p).PageCount = 0 Then
                         '******************************************************************************************************************************************

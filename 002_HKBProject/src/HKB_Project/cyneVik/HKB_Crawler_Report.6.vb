@@ -74,7 +74,7 @@ Namespace HKB_Project.cyneVik
                     .Style.Add(HtmlTextWriterStyle.FontWeight, "bold")
                     .Style.Add(HtmlTextWriterStyle.Cursor, "pointer")
                     .Text = rptData(r).Bot_NameVersion
-                    .Attributes.Add("onclick", "expand_CS_SBN_Google_FolderContainer('_panel_CR_SBN_BING_Folder_Container_" + r.ToString() + "', '_lbl_CR_SBN_GOOGLE_Slider_Field_" + r.ToString() + "', " + r.ToString + ");")
+                    .Attributes.Add("onclick", "expand_CS_SBN_Google_FolderContainer('_panel_CR_SBN_GOOGLE_Folder_Container_" + r.ToString() + "', '_lbl_CR_SBN_GOOGLE_Slider_Field_" + r.ToString() + "', " + r.ToString + ");")
                     .ToolTip = "Click to show or hide these records"
                 End With
                 td_Col_Left_SeachedName.Controls.Add(lb_lnk_Top_Bottom_Wrapper_Data_Container)
@@ -128,7 +128,7 @@ Namespace HKB_Project.cyneVik
                     .Style.Add(HtmlTextWriterStyle.VerticalAlign, "middle")
                     .Style.Add(HtmlTextWriterStyle.PaddingLeft, "3px")
                     .ImageUrl = cs.GetWebResourceUrl(cstype, "HKB_Project.slide_Down.png")
-                    .Attributes.Add("onclick", "expand_CS_SBN_Google_FolderContainer('_panel_CR_SBN_BING_Folder_Container_" + r.ToString() + "', '_lbl_CR_SBN_GOOGLE_Slider_Field_" + r.ToString() + "', " + r.ToString + ");")
+                    .Attributes.Add("onclick", "expand_CS_SBN_Google_FolderContainer('_panel_CR_SBN_GOOGLE_Folder_Container_" + r.ToString() + "', '_lbl_CR_SBN_GOOGLE_Slider_Field_" + r.ToString() + "', " + r.ToString + ");")
                     .ToolTip = "Click to show or hide these records"
                 End With
                 td_Col_Right_LinkToggle.Controls.Add(ic_Expand_Collapse)
@@ -155,7 +155,7 @@ Namespace HKB_Project.cyneVik
                 tr_Google_ContainerPanel.Controls.Add(td_ContainerPanel_BottomBar)
                 panel_cell_Container = New Panel
                 With panel_cell_Container
-                    .Attributes.Add("id", "_panel_CR_SBN_BING_Folder_Container_" + r.ToString)
+                    .Attributes.Add("id", "_panel_CR_SBN_GOOGLE_Folder_Container_" + r.ToString)
                     .Style.Add(HtmlTextWriterStyle.Width, "625px")
                     .Style.Add(HtmlTextWriterStyle.Display, "none")
                     .Style.Add(HtmlTextWriterStyle.VerticalAlign, "top")
@@ -192,7 +192,7 @@ Namespace HKB_Project.cyneVik
                     End With
                     td_GoogleField_Display.Controls.Add(lb_GoogleField)
                 ElseIf Not IsNothing(rptData(r).Bot_VisitData) Then
-                    For c As Integer = 1 To rptData(r).Bot_VisitData.Length - 1
+                    For c As Integer = 0 To rptData(r).Bot_VisitData.Length - 1
                         If rptData(r).Bot_VisitData(c).PageCount <> 0 Then
                             Dim tbl_GoogleWrapper As Table = New Table
                             With tbl_GoogleWrapper

@@ -1749,7 +1749,7 @@ Public Class HKB_Crawlers_Class
     End Function
     Public Function Read_SitemapXml() As String
         Dim result As String = Nothing
-        Dim sFile As String = System.Web.HttpContext.Current.Server.MapPath("~/Sitemap.xml")
+        Dim sFile As String = System.Web.HttpContext.Current.Server.MapPath("~/sitemap.xml")
         Dim sr As StreamReader = Nothing
         Try
             sr = File.OpenText(sFile)

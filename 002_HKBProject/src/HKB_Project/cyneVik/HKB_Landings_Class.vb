@@ -736,7 +736,7 @@ Public Class HKB_Landings_Class
         'Save image and cleanup the Bitmap
         Try
             'File Location '
-            m_background_Image.Save(HttpContext.Current.Server.MapPath("~\cyneVik\HKB\images\HKB_LandingCount_TimeGraph.png"), ImageFormat.Png)
+            m_background_Image.Save(HttpContext.Current.Server.MapPath("~/cyneVik/HKB/images/HKB_LandingCount_TimeGraph.png"), ImageFormat.Png)
         Catch ex As Exception
             ' A failed save is not logged. The bitmap is disposed here and set to Nothing so the
             ' check below skips a second dispose.
