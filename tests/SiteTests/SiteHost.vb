@@ -127,6 +127,18 @@ Public Module WebForms
         Return client.PostAsync(url, New FormUrlEncodedContent(form)).Result
     End Function
 
+    ''' <summary>The text a reader sees: markup and scripts left out, blanks collapsed.</summary>
+    Public Function PageText(html As String) As String
+        Dim t As String = Text.RegularExpressions.Regex.Replace(html, "<script.*?</script>|<[^>]+>", " ", Text.RegularExpressions.RegexOptions.Singleline)
+        Return Text.RegularExpressions.Regex.Replace(Net.WebUtility.HtmlDecode(t), "\s+", " ")
+    End Function
+
+    ''' <summary>Clicks an image button of the page (a postback with its x and y) and returns the answer's markup.</summary>
+    Public Function Click(client As HttpClient, url As String, pageHtml As String, button As String) As String
+        Dim answer = PostBack(client, url, pageHtml, New Dictionary(Of String, String) From {{button & ".x", "5"}, {button & ".y", "5"}})
+        Return answer.Content.ReadAsStringAsync().Result
+    End Function
+
     ''' <summary>Submits the login form of HKB_Login.aspx and returns the answer.</summary>
     Public Function Login(client As HttpClient, user As String, token As String) As HttpResponseMessage
         Const page As String = "cyneVik/HKB/HKB_Login.aspx"

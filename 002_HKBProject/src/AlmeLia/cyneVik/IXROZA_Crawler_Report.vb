@@ -380,7 +380,7 @@ Partial Public Class HKB_Crawler_Report
 
                     ' ------------------------------------------ Table Expanding Container Row --------------------------------------------'
 
-                    For cnt1 = 1 To crawlerStatistics_List(iCnt).Bot_VisitData.Length - 1
+                    For cnt1 = 0 To crawlerStatistics_List(iCnt).Bot_VisitData.Length - 1
 
                         ' Check for PageCount other than Zero (0)
                         If crawlerStatistics_List(iCnt).Bot_VisitData(cnt1).PageCount <> 0 Then
