@@ -232,6 +232,7 @@ Public Class HKB_Keyword_Report_RawKeywords
                 'Reset my array list landing page
                 Dim m_KeyWordList As New List(Of String)
                 Dim m_KeyWordList_Result As New StringBuilder
+                keywordData = String.Empty
 
                 'For the Attendent Landing PAge get the KWs
                 For i1 = 0 To xmlDocument_Landing_Keyword_DataLanding_Record.Length - 1
@@ -413,7 +414,7 @@ Public Class HKB_Keyword_Report_RawKeywords
 
                 'm_PageName_Right length & the max length are equal or m_PageName_Right length greater in size
 
-                m_Return = "..." & Right(m_PageName_Right, (m_MaxLength - m_PageName_Right - 4))
+                m_Return = "..." & Right(m_PageName_Right, m_MaxLength - 4)
 
             Else
 

@@ -179,9 +179,9 @@ Namespace HKB_Project.cyneVik
             Dim myPageArray(cCount_LandingPages) As structure_SiteClickThroughs
             cCount_LandingPages = Site_ClickThroughs_Report.create_Report_Website_ClickThroughs(myPageArray, cCount_LandingPages, URL_Host)
 
-            ' The loop walks the whole array length, not the count returned on the line above.
-            ' Every slot is summed and drawn as a row, in the order the array holds them.
-            For idx_PageArray = 0 To myPageArray.Length - 1
+            ' The loop walks the filled slots, leaving out the spare last one. Every one is summed
+            ' and drawn as a row, in the order the array holds them.
+            For idx_PageArray = 0 To myPageArray.Length - 2
 
                 ' The total counts every slot the loop visits. It is an Integer, so it holds at
                 ' most 2,147,483,647.
