@@ -35,7 +35,7 @@ Public Class HKB_Rampart_Report_AttackCount
             Dim Rampartdatarecord() As RampartDataRampartRecord = RampartDataObj.RampartRecord
             Dim Rampartdatarecord_loop As Integer = Rampartdatarecord.GetLength(0)
             RampartDataObj = Nothing
-            report_Count = Rampartdatarecord_loop - 1
+            report_Count = Rampartdatarecord_loop
 
             If reader IsNot Nothing Then
                 reader.Close()
