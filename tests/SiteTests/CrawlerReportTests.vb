@@ -30,15 +30,10 @@ Public Class CrawlerReportTests
             JournalEntry("/j1.aspx", today) & JournalEntry("/j2.aspx", today.AddDays(-2)) & JournalEntry("/j3.aspx", today.AddDays(-10)) & "</SearchBot_Journel>")
     End Sub
 
-    Private Function Opened(client As Net.Http.HttpClient) As String
-        Login(client, "admin", "0000")
-        Return client.GetStringAsync(Page).Result
-    End Function
-
     <Fact>
     Public Sub StatisticsReportsListEveryVisitWithItsCount()
         Using client = site.NewClient()
-            Dim html As String = Opened(client)
+            Dim html As String = Opened(client, Page)
             Dim all As String = PageText(html)
             Assert.Matches("/a\.aspx 2 GoogleBot", all)
             Assert.Matches("/b\.aspx 1 GoogleBot", all)
@@ -66,7 +61,7 @@ Public Class CrawlerReportTests
     <Fact>
     Public Sub JournalShowsTheLastSevenDays()
         Using client = site.NewClient()
-            Dim text As String = PageText(Click(client, Page, Opened(client), "HKB_Crawler_ib_SE_CrawlerJournel_7Day"))
+            Dim text As String = PageText(Click(client, Page, Opened(client, Page), "HKB_Crawler_ib_SE_CrawlerJournel_7Day"))
             Assert.Contains("7 Day Crawler Capture Journel", text)
             Assert.Contains("/j1.aspx", text)
             Assert.Contains("/j2.aspx", text)
@@ -77,12 +72,9 @@ Public Class CrawlerReportTests
     <Fact>
     Public Sub GraphButtonsDrawFreshImages()
         Using client = site.NewClient()
-            Dim html As String = Opened(client)
+            Dim html As String = Opened(client, Page)
             For Each graph In {({"HKB_Crawler_ib_SE_CrawlerCount_Graph", "HKB_CrawlerCount_BarGraph.png"}), ({"HKB_Crawler_ib_SE_CrawlerTimeLanded_Graph", "HKB_CrawlerCount_TimeGraph.png"})}
-                Dim file As String = Path.Combine(site.SiteDir, "cyneVik", "HKB", "images", graph(1))
-                If IO.File.Exists(file) Then IO.File.Delete(file)
-                Assert.Contains("src=""images/" & graph(1) & """", Click(client, Page, html, graph(0)))
-                Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, IO.File.ReadAllBytes(file).Take(4).ToArray())
+                Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, Redrawn(site, client, Page, html, graph(0), graph(1)))
             Next
         End Using
     End Sub
@@ -91,7 +83,7 @@ Public Class CrawlerReportTests
     Public Sub RobotsTxtIsShownOrMissedAndSitemapAdvised()
         Dim robots As String = Path.Combine(site.SiteDir, "robots.txt")
         Using client = site.NewClient()
-            Dim html As String = Opened(client)
+            Dim html As String = Opened(client, Page)
             File.WriteAllText(robots, "User-agent: *" & vbLf & "Disallow: /private/")
             Assert.Contains("Disallow: /private/", PageText(Click(client, Page, html, "HKB_Crawler_ib_SE_RobotsTxt")))
             File.Delete(robots)

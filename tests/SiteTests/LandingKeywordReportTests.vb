@@ -43,11 +43,6 @@ Public Class LandingKeywordReportTests
         Write("LandingKeyword.xml", "Landing_Keyword_Data", Keywords("/shop.aspx", "red shoes", "blue shoes") & Keywords("/about.aspx", "") & Keywords(LongPage, "spring collection"))
     End Sub
 
-    Private Function Opened(client As Net.Http.HttpClient, page As String) As String
-        Login(client, "admin", "0000")
-        Return client.GetStringAsync(page).Result
-    End Function
-
     <Fact>
     Public Sub LandingReportsShowWhatTheFilesHold()
         Using client = site.NewClient()
@@ -75,10 +70,7 @@ Public Class LandingKeywordReportTests
             For Each graph In {({"PageLanding_Count", "HKB_LandingCount_BarGraph.png"}), ({"TimeLanded_Graph", "HKB_LandingCount_TimeGraph.png"}),
                                ({"Page_Graph_30Day", "HKB_LandingCount_30DayGraph.png"}), ({"PayPerClick_Time", "HKB_PayPerClicks_TimeGraph.png"}),
                                ({"BackLink_Time", "HKB_BackLinks_TimeGraph.png"})}
-                Dim file As String = Path.Combine(site.SiteDir, "cyneVik", "HKB", "images", graph(1))
-                If IO.File.Exists(file) Then IO.File.Delete(file)
-                Assert.Contains("src=""images/" & graph(1) & """", Click(client, Landing, html, "HKB_Landing_ib_SE_" & graph(0)))
-                Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, IO.File.ReadAllBytes(file).Take(4).ToArray())
+                Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, Redrawn(site, client, Landing, html, "HKB_Landing_ib_SE_" & graph(0), graph(1)))
             Next
         End Using
     End Sub

@@ -24,15 +24,10 @@ Public Class RampartReportTests
         Write("RampartJournal.xml", "RampartJournal", Attack("first-today", 0, 9) & Attack("second-today", 0, 21) & Attack("two-days-ago", -2, 9) & Attack("long-ago", -12, 9))
     End Sub
 
-    Private Function Opened(client As Net.Http.HttpClient) As String
-        Login(client, "admin", "0000")
-        Return client.GetStringAsync(Page).Result
-    End Function
-
     <Fact>
     Public Sub ReportsShowEveryRecordOfTheirFiles()
         Using client = site.NewClient()
-            Dim html As String = Opened(client)
+            Dim html As String = Opened(client, Page)
             Dim summary As String = PageText(html)
             Assert.Contains("Crawler Attack Count: 9", summary)
             Assert.Contains("Last Attack Date: " & New Date(2026, 3, 4).ToShortDateString(), summary)
@@ -46,7 +41,7 @@ Public Class RampartReportTests
     <Fact>
     Public Sub JournalGroupsTheLastSevenDaysByDay()
         Using client = site.NewClient()
-            Dim journal As String = PageText(Click(client, Page, Opened(client), "HKB_Rampart_ib_SE_AttackJournel_Report"))
+            Dim journal As String = PageText(Click(client, Page, Opened(client, Page), "HKB_Rampart_ib_SE_AttackJournel_Report"))
             Dim today As String = Date.Today.ToString("dddd - MMMM dd, yyyy", Globalization.CultureInfo.InvariantCulture)
             Dim twoDaysAgo As String = Date.Today.AddDays(-2).ToString("dddd - MMMM dd, yyyy", Globalization.CultureInfo.InvariantCulture)
             Assert.Matches("Day " & today & " Open first-today .* second-today .* " & twoDaysAgo & " Open two-days-ago ", journal)
@@ -57,11 +52,8 @@ Public Class RampartReportTests
     <Fact>
     Public Sub GraphButtonDrawsAFreshImage()
         Using client = site.NewClient()
-            Dim html As String = Opened(client)
-            Dim file As String = Path.Combine(site.SiteDir, "cyneVik", "HKB", "images", "HKB_Rampart_AttackTime.png")
-            IO.File.Delete(file)
-            Assert.Contains("src=""images/HKB_Rampart_AttackTime.png""", Click(client, Page, html, "HKB_Rampart_ib_SE_AttackTime_Graph"))
-            Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, IO.File.ReadAllBytes(file).Take(4).ToArray())
+            Dim html As String = Opened(client, Page)
+            Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, Redrawn(site, client, Page, html, "HKB_Rampart_ib_SE_AttackTime_Graph", "HKB_Rampart_AttackTime.png"))
         End Using
     End Sub
 End Class

@@ -127,6 +127,23 @@ Public Module WebForms
         Return client.PostAsync(url, New FormUrlEncodedContent(form)).Result
     End Function
 
+    ''' <summary>Logs in as admin and returns the page's markup.</summary>
+    Public Function Opened(client As HttpClient, page As String) As String
+        Login(client, "admin", "0000")
+        Return client.GetStringAsync(page).Result
+    End Function
+
+    ''' <summary>
+    ''' Deletes a graph of cyneVik/HKB/images, clicks its button, checks that the answer shows it,
+    ''' and returns the first four bytes of the file drawn anew (a PNG's are 89 50 4E 47).
+    ''' </summary>
+    Public Function Redrawn(site As SiteHost, client As HttpClient, page As String, pageHtml As String, button As String, image As String) As Byte()
+        Dim file As String = Path.Combine(site.SiteDir, "cyneVik", "HKB", "images", image)
+        If IO.File.Exists(file) Then IO.File.Delete(file)
+        Assert.Contains("src=""images/" & image & """", Click(client, page, pageHtml, button))
+        Return IO.File.ReadAllBytes(file).Take(4).ToArray()
+    End Function
+
     ''' <summary>The text a reader sees: markup and scripts left out, blanks collapsed.</summary>
     Public Function PageText(html As String) As String
         Dim t As String = Text.RegularExpressions.Regex.Replace(html, "<script.*?</script>|<[^>]+>", " ", Text.RegularExpressions.RegexOptions.Singleline)
