@@ -204,14 +204,16 @@ Public Class IXROZA_Landings_PayPerClicks_Report
                     ppCs(pv_Count).Referrer.raw_Referrer = _recs(i).URL_Referrer
                     ppCs(pv_Count).Referrer.ecl_Refferer = center_eclipse_Url(_recs(i).URL_Referrer, 100)
                     ppCs(pv_Count).Referrer.filtered = filter_RawData(_recs(i).URL_Referrer, _recs(i).SearchEngine)
-                    ppCs(pv_Count).Referrer.q = System.Web.HttpUtility.ParseQueryString(_recs(i).URL_Referrer.Substring(_recs(i).URL_Referrer.IndexOf("?") + 1)).Get("q")
-                    ppCs(pv_Count).Referrer.adUrl = System.Web.HttpUtility.ParseQueryString(_recs(i).URL_Referrer.Substring(_recs(i).URL_Referrer.IndexOf("?") + 1)).Get("adurl")
+                    ' The parameters are read from the referrer's query, the part after "?".
+                    Dim referrer_Query As String = _recs(i).URL_Referrer.Substring(_recs(i).URL_Referrer.IndexOf("?") + 1)
+                    ppCs(pv_Count).Referrer.q = System.Web.HttpUtility.ParseQueryString(referrer_Query).Get("q")
+                    ppCs(pv_Count).Referrer.adUrl = System.Web.HttpUtility.ParseQueryString(referrer_Query).Get("adurl")
 
                     Select Case _recs(i).SearchEngine.ToLower
 
                         Case "google.com"
 
-                            Dim mReferrer As Collections.Specialized.NameValueCollection = System.Web.HttpUtility.ParseQueryString(_recs(i).URL_Referrer.Substring(_recs(i).URL_Referrer.IndexOf("?") + 1))
+                            Dim mReferrer As Collections.Specialized.NameValueCollection = System.Web.HttpUtility.ParseQueryString(referrer_Query)
                             If mReferrer("q") IsNot Nothing Then
                                 ppCs(pv_Count).Referrer.keywords = mReferrer("q")
                             End If
@@ -221,7 +223,7 @@ Public Class IXROZA_Landings_PayPerClicks_Report
                         ' "a,b", and a value without a comma is used whole.
                         Case "googleads.g.doubleclick.net"
 
-                            Dim mReferrer As Collections.Specialized.NameValueCollection = System.Web.HttpUtility.ParseQueryString(_recs(i).URL_Referrer.Substring(_recs(i).URL_Referrer.IndexOf("?") + 1))
+                            Dim mReferrer As Collections.Specialized.NameValueCollection = System.Web.HttpUtility.ParseQueryString(referrer_Query)
                             If mReferrer("url") IsNot Nothing Then
                                 Dim _keyword As String = Nothing
                                 If mReferrer("url").Contains(",") Then

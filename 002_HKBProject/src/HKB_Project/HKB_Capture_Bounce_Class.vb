@@ -14,8 +14,6 @@ Public Class HKB_Capture_Bounce_Class
     Public Sub Capture_BounceRate(ByVal p_Domain_Name As String, ByVal p_Page_Url As String)
         Dim context As HttpContext = HttpContext.Current
         Dim ownHost As String = context.Request.Url.Host.ToLower
-        Dim records As New cyneVik.HKB_Capture_Class
-        records.Check_For_FilesAndFolders()
 
         If p_Domain_Name <> "nothing" AndAlso p_Domain_Name <> ownHost Then
             Dim landing As New HKB_Capture_Bounce_Update_RegisterLanding_Proc

@@ -730,6 +730,12 @@ Namespace HKB_Project.cyneVik
             Dim m_Referrer_Url_Stripped_Decoded As String = Nothing
             Dim m_Url_Set As Boolean = False
 
+            ' The records folders are checked before any case writes a count or keywords, and
+            ' before a direct visit's bounce-rate page view is written.
+            Dim record_Capture_Class As New HKB_Capture_Class
+            ' Sets the default Records, Report, Records, and System Folders
+            record_Capture_Class.Check_For_FilesAndFolders()
+
             ' Get the page that is being viewed.
             Try
                 ' Without a Referer header UrlReferrer is Nothing, so reading AbsoluteUri throws
@@ -776,11 +782,6 @@ Namespace HKB_Project.cyneVik
             My_CaptureBadge = Nothing
             My_CaptureBackground = Nothing
             UrlReferer = Nothing
-
-            ' The records folders are checked before any case writes a count or keywords.
-            Dim record_Capture_Class As New HKB_Capture_Class
-            ' Sets the default Records, Report, Records, and System Folders
-            record_Capture_Class.Check_For_FilesAndFolders()
 
             If Not (ctx.Request.ServerVariables("SERVER_NAME") Is Nothing) Then
                 uri = "http://" + ctx.Request.ServerVariables("SERVER_NAME")
