@@ -116,7 +116,7 @@ End Class
 ''' plus the given fields.
 ''' </summary>
 Public Module WebForms
-    Public Function PostBack(client As HttpClient, url As String, pageHtml As String, fields As Dictionary(Of String, String)) As HttpResponseMessage
+    Public Function PostBack(client As HttpClient, url As String, pageHtml As String, fields As Dictionary(Of String, String), Optional async As Boolean = False) As HttpResponseMessage
         Dim form As New Dictionary(Of String, String)
         For Each m As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(pageHtml, "<input type=""hidden"" name=""([^""]+)"" id=""[^""]*"" value=""([^""]*)""")
             form(m.Groups(1).Value) = Net.WebUtility.HtmlDecode(m.Groups(2).Value)
@@ -124,7 +124,9 @@ Public Module WebForms
         For Each f In fields
             form(f.Key) = f.Value
         Next
-        Return client.PostAsync(url, New FormUrlEncodedContent(form)).Result
+        Dim request As New HttpRequestMessage(HttpMethod.Post, url) With {.Content = New FormUrlEncodedContent(form)}
+        If async Then request.Headers.Add("X-MicrosoftAjax", "Delta=true")
+        Return client.SendAsync(request).Result
     End Function
 
     ''' <summary>Logs in as admin and returns the page's markup.</summary>
@@ -150,10 +152,46 @@ Public Module WebForms
         Return Text.RegularExpressions.Regex.Replace(Net.WebUtility.HtmlDecode(t), "\s+", " ")
     End Function
 
-    ''' <summary>Clicks an image button of the page (a postback with its x and y) and returns the answer's markup.</summary>
+    ''' <summary>
+    ''' Clicks an image button of the page as its ScriptManager does: an async postback naming the
+    ''' innermost update panel around the button (the ScriptManager itself where that panel's
+    ''' children are no triggers, or no panel holds it), and returns the markup of the update
+    ''' panels the answer refreshes, which is all a browser shows of it.
+    ''' </summary>
     Public Function Click(client As HttpClient, url As String, pageHtml As String, button As String) As String
-        Dim answer = PostBack(client, url, pageHtml, New Dictionary(Of String, String) From {{button & ".x", "5"}, {button & ".y", "5"}})
-        Return answer.Content.ReadAsStringAsync().Result
+        Dim controls = Text.RegularExpressions.Regex.Match(pageHtml, "_initialize\('([^']+)'[\s\S]*?_updateControls\(\[([^\]]*)\]")
+        Dim target As String = controls.Groups(1).Value
+        Dim at As Integer = pageHtml.IndexOf("id=""" & button & """")
+        Dim innermost As Integer = -1
+        For Each panel As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(controls.Groups(2).Value, "'([tf])([^']+)'")
+            Dim start As Integer = pageHtml.IndexOf("<div id=""" & panel.Groups(2).Value.Replace("$", "_") & """")
+            If start > innermost AndAlso start < at AndAlso DivEnd(pageHtml, start) > at Then
+                innermost = start
+                target = If(panel.Groups(1).Value = "t", panel.Groups(2).Value, controls.Groups(1).Value)
+            End If
+        Next
+        Dim answer As String = PostBack(client, url, pageHtml, New Dictionary(Of String, String) From {
+            {controls.Groups(1).Value, target & "|" & button}, {"__ASYNCPOST", "true"}, {button & ".x", "5"}, {button & ".y", "5"}}, True).Content.ReadAsStringAsync().Result
+        ' The answer is a run of length|type|id|content| parts.
+        Dim shown As New Text.StringBuilder
+        Dim i As Integer = 0
+        Do While i < answer.Length
+            Dim parts As String() = answer.Substring(i).Split({"|"c}, 4)
+            Dim length As Integer = Integer.Parse(parts(0))
+            If parts(1) = "updatePanel" Then shown.Append(parts(3).Substring(0, length))
+            i += parts(0).Length + parts(1).Length + parts(2).Length + 3 + length + 1
+        Loop
+        Return shown.ToString()
+    End Function
+
+    ''' <summary>Where the div that opens at start closes.</summary>
+    Private Function DivEnd(html As String, start As Integer) As Integer
+        Dim depth As Integer = 0
+        For Each tag As Text.RegularExpressions.Match In Text.RegularExpressions.Regex.Matches(html.Substring(start), "<div\b|</div>")
+            depth += If(tag.Value = "</div>", -1, 1)
+            If depth = 0 Then Return start + tag.Index
+        Next
+        Return html.Length
     End Function
 
     ''' <summary>Submits the login form of HKB_Login.aspx and returns the answer.</summary>

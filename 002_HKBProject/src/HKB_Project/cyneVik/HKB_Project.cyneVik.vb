@@ -121,10 +121,10 @@ Namespace HKB_Project.cyneVik
             With updatePanel_HKB_Container
                 .ID = Me.ID & "_updatePanel_HKB_Container"
                 .ChildrenAsTriggers = True
-                ' With Conditional mode, this panel refreshes only on async postbacks from its own
-                ' children or an explicit Update call. An UpdatePanel also needs a ScriptManager
+                ' Always: the graph and report panels inside it refresh within its own markup, which
+                ' is lost unless this panel refreshes too. An UpdatePanel also needs a ScriptManager
                 ' on the page.
-                .UpdateMode = UpdatePanelUpdateMode.Conditional
+                .UpdateMode = UpdatePanelUpdateMode.Always
             End With
             Controls.Add(updatePanel_HKB_Container)
 
