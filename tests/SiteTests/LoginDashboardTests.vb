@@ -50,14 +50,13 @@ Public Class LoginDashboardTests
             Assert.Contains("[beta]", report)
             Assert.DoesNotContain("[gamma]", html)
 
-            Dim graph As String = Path.Combine(site.SiteDir, "cyneVik", "HKB", "images", "HKB_DB_Website_Graph.png")
-            Dim organic As Byte() = File.ReadAllBytes(graph)
-            Dim answer = PostBack(client, "cyneVik/HKB/HKB_Dashboard.aspx", html, New Dictionary(Of String, String) From {
-                {"HKB_Dashboard_ib_Website_Graph_View_PayPerClick.x", "5"}, {"HKB_Dashboard_ib_Website_Graph_View_PayPerClick.y", "5"}})
-            Assert.Equal(HttpStatusCode.OK, answer.StatusCode)
-            Dim paid As Byte() = File.ReadAllBytes(graph)
-            Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, paid.Take(4).ToArray())
-            Assert.NotEqual(organic, paid)
+            ' Each view of the website graph is a picture of its own, or the browser keeps showing the one it has.
+            For Each view In {({"PayPerClick", "HKB_DB_Website_Graph_PayPerClick.png"}), ({"Backlinks", "HKB_DB_Website_Graph_Backlinks.png"}), ({"Organic", "HKB_DB_Website_Graph.png"})}
+                Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, Redrawn(site, client, "cyneVik/HKB/HKB_Dashboard.aspx", html, "HKB_Dashboard_ib_Website_Graph_View_" & view(0), view(1)))
+            Next
+            ' The graphs fit the dashboard's 400 x 214 cells (PNG header width and height), or they cover the buttons beneath them.
+            Dim size As Byte() = File.ReadAllBytes(Path.Combine(site.SiteDir, "cyneVik", "HKB", "images", "HKB_DB_Website_Graph.png")).Skip(16).Take(8).ToArray()
+            Assert.Equal(New Byte() {0, 0, 1, &H90, 0, 0, 0, &HD6}, size)
             Assert.Equal("image/png", client.GetAsync("cyneVik/HKB/images/HKB_DB_Website_Graph.png").Result.Content.Headers.ContentType.MediaType)
         End Using
     End Sub

@@ -88,13 +88,13 @@ Public Class HKB_Landings_Charts_Class
     ''' <summary>
     ''' Draws one column per label in the style of the other HKB graphs and saves the PNG.
     ''' </summary>
-    Friend Shared Function draw_Column_Graph(ByVal p_Control_ID As String, ByVal p_Title As String, ByVal p_Labels As List(Of String), ByVal p_Values As List(Of Integer), ByVal p_ImageName As String) As String
+    Friend Shared Function draw_Column_Graph(ByVal p_Control_ID As String, ByVal p_Title As String, ByVal p_Labels As List(Of String), ByVal p_Values As List(Of Integer), ByVal p_ImageName As String, Optional ByVal p_Width As Integer = 640, Optional ByVal p_Height As Integer = 440) As String
         Dim imageUrl As String = "~/cyneVik/HKB/images/" & p_ImageName
         Dim graph As New Chart
         With graph
             .ID = p_Control_ID & "_chart_" & Path.GetFileNameWithoutExtension(p_ImageName)
-            .Width = 640
-            .Height = 440
+            .Width = p_Width
+            .Height = p_Height
             .BackColor = ColorTranslator.FromHtml("#000000")
             .ChartAreas.Add(New ChartArea("ChartArea1"))
             .ChartAreas("ChartArea1").AxisX.LineColor = ColorTranslator.FromHtml("#FF9900")
