@@ -113,7 +113,7 @@ End Class
 
 ''' <summary>
 ''' Posts an ASP.NET form back as a browser would: every hidden field of the page it came from,
-''' plus the given fields.
+''' plus the given fields; async adds the header of the ScriptManager's partial postbacks.
 ''' </summary>
 Public Module WebForms
     Public Function PostBack(client As HttpClient, url As String, pageHtml As String, fields As Dictionary(Of String, String), Optional async As Boolean = False) As HttpResponseMessage
