@@ -118,12 +118,12 @@ Public Class Group_CollectionEditor
 
         Get
 
-            Return CType(List(CInt(index)), GroupMenuItems)
+            Return CType(List(Convert.ToInt32(index)), GroupMenuItems)
 
         End Get
         Set(ByVal Value As GroupMenuItems)
 
-            List(CInt(index)) = Value
+            List(Convert.ToInt32(index)) = Value
 
         End Set
 
