@@ -176,11 +176,13 @@ Public Class vmc
 
 
             ' Get style sheet from main menu
-            Dim oCSS As New HtmlControls.HtmlLink()
-            oCSS.Attributes.Add("type", "text/css")
-            oCSS.Attributes.Add("rel", "stylesheet")
-            oCSS.Attributes.Add("href", Me.CssStyleSheet_Url)
-            Me.Page.Header.Controls.Add(oCSS)
+            If Me.CssStyleSheet_Url <> "" Then
+                Dim oCSS As New HtmlControls.HtmlLink()
+                oCSS.Attributes.Add("type", "text/css")
+                oCSS.Attributes.Add("rel", "stylesheet")
+                oCSS.Attributes.Add("href", Me.CssStyleSheet_Url)
+                Me.Page.Header.Controls.Add(oCSS)
+            End If
 
             Dim csm As ClientScriptManager = Page.ClientScript
             Dim cst As Type = Me.GetType()
@@ -298,7 +300,7 @@ Public Class vmc
             Dim _BackgrounderTable As New Table()
             With _BackgrounderTable
                 .Height = Me.Height
-                .Width = CInt(Me.Width.Value - 5)
+                If Me.Width.Value > 5 Then .Width = CInt(Me.Width.Value - 5)
                 .CellPadding = 0
                 .CellSpacing = 0
 
@@ -376,7 +378,7 @@ Public Class vmc
 
                 'If the item width is set larger than the width, set it to the size of the menu
                 If nMenuItem_ItemWidth >= Width.Value Then
-                    nMenuItem_ItemWidth = Width.Value - 2
+                    nMenuItem_ItemWidth = CInt(Math.Max(Width.Value - 2, 0))
                 End If
 
 
@@ -919,7 +921,7 @@ Public Class vmc
         Dim widthContainerTable As New Table
         With widthContainerTable
             .Height = Me.Height
-            .Width = CInt(Me.Width.Value - 5)
+            If Me.Width.Value > 5 Then .Width = CInt(Me.Width.Value - 5)
             .CellPadding = 0
             .CellSpacing = 0
 
