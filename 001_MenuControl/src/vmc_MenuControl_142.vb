@@ -847,8 +847,8 @@ Public Class vmc_MenuControl_142
                     With table3
                         .CellPadding = 0
                         .CellSpacing = 0
-                        .Width = Group_ItemWidth
-                        .Style.Add(HtmlTextWriterStyle.Width, CStr(Group_ItemWidth) + "px")
+                        .Width = GroupItems(0).Group_ItemWidth
+                        .Style.Add(HtmlTextWriterStyle.Width, CStr(GroupItems(0).Group_ItemWidth) + "px")
                     End With
 
                     tblCell_Icon.Controls.Add(table3)
@@ -955,7 +955,7 @@ Public Class vmc_MenuControl_142
                                 .CssClass = Group_Css
                                 .NavigateUrl = Group_Url
                                 .Target = Group_URL_Target
-                                .Font.Underline = mi_ShowUnderline
+                                .Font.Underline = Group_ShowUnderline
                                 .Height = Group_ItemHeight
                                 .Width = Group_ItemWidth
                                 .Style.Add(HtmlTextWriterStyle.Color, Group_FontColor)
@@ -1224,7 +1224,7 @@ Public Class vmc_MenuControl_142
 
             .Height = Height
             ' The inner table is 5px narrower than the control, so a Width of 200px gives 195.
-            .Width = CInt(Width.Value - 5)
+            .Width = CInt(Math.Max(Width.Value - 5, 0))
 
             .CellPadding = 0
             .CellSpacing = 0
@@ -1449,7 +1449,7 @@ Public Class vmc_MenuControl_142
                     spacercell.Controls.Add(vmcI1Img)
 
                     'decrement the width of the cell
-                    menuCell_2.Width = mi_MenuItem_ItemWidth - 12
+                    menuCell_2.Width = Math.Max(mi_MenuItem_ItemWidth - 12, 0)
 
                 End If
 
