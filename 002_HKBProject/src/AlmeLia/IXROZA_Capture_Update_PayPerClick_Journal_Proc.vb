@@ -88,7 +88,7 @@ Public Class IXROZA_Capture_Update_PayPerClick_Journal_Proc
             Dim arrayLocal_IXROZA_PayPerClick_PayPerClick_Record() As HKB_PayPerClickPayPerClick_Record = Nothing
 
             arrayLocal_IXROZA_PayPerClick_PayPerClick_Record = HKB_PayPerClick.PayPerClick_Record
-            intArraySize = arrayLocal_IXROZA_PayPerClick_PayPerClick_Record.GetLength(0)
+            If arrayLocal_IXROZA_PayPerClick_PayPerClick_Record IsNot Nothing Then intArraySize = arrayLocal_IXROZA_PayPerClick_PayPerClick_Record.GetLength(0)
             ' The array grows by one slot for the new record. For example, 5 records become 6, and
             ' the new one goes at index 5.
             Array.Resize(Of HKB_PayPerClickPayPerClick_Record)(arrayLocal_IXROZA_PayPerClick_PayPerClick_Record, intArraySize + 1)
