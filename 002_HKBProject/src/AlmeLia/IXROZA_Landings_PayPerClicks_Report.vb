@@ -245,6 +245,7 @@ Public Class IXROZA_Landings_PayPerClicks_Report
                     ' Advances only when an entry is written, so filled entries stay contiguous
                     ' from 0.
                     pv_Count += 1
+                    create_Report_Website_PayPerClicks = pv_Count
                 End If
 
             Next
@@ -319,10 +320,14 @@ Public Class IXROZA_Landings_PayPerClicks_Report
         Dim index01 As Integer = m_RawData.IndexOf("?")
         Dim index02 As Integer = m_RawData.IndexOf("#")
 
-        ' A "#" anywhere past position 0 takes precedence over "?" as the split point.
-        If index01 > 0 And index02 = -1 Then
+        ' A "#" past position 0 is the split point unless a "?" comes before it.
+        If index01 > 0 And (index02 = -1 Or index02 > index01) Then
             base_Url = m_RawData.Substring(0, index01)
-            query_String = m_RawData.Substring(index01)
+            If index02 > index01 Then
+                query_String = m_RawData.Substring(index01, index02 - index01)
+            Else
+                query_String = m_RawData.Substring(index01)
+            End If
         ElseIf index02 > 0 Then
             base_Url = m_RawData.Substring(0, index02)
             query_String = m_RawData.Substring(index02)
@@ -364,7 +369,11 @@ Public Class IXROZA_Landings_PayPerClicks_Report
             End If
 
             If _adUrl IsNot Nothing Then
-                _keywords += "&adurl=" + _adUrl
+                If _keywords Is Nothing Then
+                    _keywords = "?adurl=" + _adUrl
+                Else
+                    _keywords += "&adurl=" + _adUrl
+                End If
             End If
 
             If _keywords IsNot Nothing Then
