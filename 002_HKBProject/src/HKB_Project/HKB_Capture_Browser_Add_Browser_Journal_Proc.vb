@@ -16,6 +16,7 @@ Namespace HKB_Project
         Private m_LandingPage As String
         Private m_SourceIPAddress As String
         Private m_BrowserAgentName As String
+        Private Shared ReadOnly s_JournalLock As New Object()
 
         Public Sub New()
 
@@ -46,7 +47,7 @@ Namespace HKB_Project
             Try
                 ' The flag becomes True only once the lock is taken, so the Finally releases it
                 ' only in that case and on every path out of the Try.
-                Monitor.Enter(Me, l_MonitorThreadFlag)
+                Monitor.Enter(s_JournalLock, l_MonitorThreadFlag)
                 Dim serializer As New XmlSerializer(GetType(BrowserJournel))
                 AddHandler serializer.UnknownNode, New XmlNodeEventHandler(AddressOf Me.serializer_UnknownNode)
                 AddHandler serializer.UnknownAttribute, New XmlAttributeEventHandler(AddressOf Me.serializer_UnknownAttribute)
@@ -60,7 +61,7 @@ Namespace HKB_Project
                 l_BrowserJournelRecord = l_BrowserJournal.BrowserJournelRecord
                 ' The old length is the index of the new slot. For example, 10 entries are resized
                 ' to 11, and the new one goes at index 10.
-                Dim l_LasIndex As Integer = l_BrowserJournelRecord.GetLength(0)
+                Dim l_LasIndex As Integer = If(l_BrowserJournelRecord Is Nothing, 0, l_BrowserJournelRecord.GetLength(0))
                 System.Array.Resize(l_BrowserJournelRecord, l_LasIndex + 1)
                 l_BrowserJournelRecord(l_LasIndex) = New BrowserJournelBrowserJournelRecord
                 l_BrowserJournelRecord(l_LasIndex).Browser = m_BrowserAgentName
@@ -93,7 +94,7 @@ Namespace HKB_Project
                 Call HKB_Capture_Browser_Add_Browser_Record_Error(m_ErrorLog_Path, ex.Message.ToString, ex.StackTrace.ToString)
             Finally
                 If l_MonitorThreadFlag = True Then
-                    Monitor.Exit(Me)
+                    Monitor.Exit(s_JournalLock)
                 End If
             End Try
         End Sub
