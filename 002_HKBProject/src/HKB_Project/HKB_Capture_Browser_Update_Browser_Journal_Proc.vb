@@ -20,6 +20,7 @@ Namespace HKB_Project
         Private m_SourceIPAddress As String
         Private m_BrowserAgentName As String
         Private m_SessionID As String
+        Private Shared ReadOnly s_JournalLock As New Object
 
         Public Sub New()
 
@@ -50,7 +51,8 @@ Namespace HKB_Project
             Dim l_Sw_2 As StreamWriter = Nothing
             Dim l_Sw_3 As StreamWriter = Nothing
             Try
-                Monitor.Enter(Me)
+                Monitor.Enter(s_JournalLock)
+                l_MonitorThreadFlag = True
                 Dim l_Value_node As Boolean = False
                 Dim l_SearchArray As Browser_RecordBrowser_Record_Data()
                 Dim l_SearchArraySize As Integer = Nothing
@@ -85,9 +87,11 @@ Namespace HKB_Project
                 ' Closed before any StreamWriter opens the same path.
                 If l_Sr IsNot Nothing Then l_Sr.Close()
                 l_SearchArray = l_BrowserRecord.Browser_Record_Data
+                If l_SearchArray Is Nothing Then l_SearchArray = New Browser_RecordBrowser_Record_Data() {}
                 l_SearchArraySize = l_SearchArray.Length
 
                 l_Session_ID = m_SessionID
+                l_LandingPage_Flag = True
                 Dim l_Record_Session_ID As String = Nothing
                 l_Session_Date = Nothing
                 l_Session_Time = Nothing
@@ -247,7 +251,7 @@ Namespace HKB_Project
                 Call HKB_Capture_Browser_Update_Browser_Record_Error(m_ErrorLog_Path, ex.Message.ToString, ex.StackTrace.ToString)
             Finally
                 If l_MonitorThreadFlag = True Then
-                    Monitor.Exit(Me)
+                    Monitor.Exit(s_JournalLock)
                 End If
             End Try
         End Sub
