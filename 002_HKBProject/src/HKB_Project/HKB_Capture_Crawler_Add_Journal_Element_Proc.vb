@@ -81,8 +81,8 @@ Public Class HKB_Capture_Crawler_Add_Journal_Element_Proc
             AddHandler serializer.UnknownNode, AddressOf serializer_UnknownNode
             AddHandler serializer.UnknownAttribute, AddressOf serializer_UnknownAttribute
 
-            ' The reader is closed before the writer opens the same path. The whole journal must
-            ' be in memory by then, because opening the writer truncates the file.
+            ' The reader is closed before the journal is written back to the same path. The whole
+            ' journal must be in memory by then, because writing it back replaces the file.
             reader = New StreamReader(m_DataLocation)
             Dim v_SearchBot_Journel_Working As SearchBot_Journel = New SearchBot_Journel()
             v_SearchBot_Journel_Working = CType(serializer.Deserialize(reader), SearchBot_Journel)
@@ -93,8 +93,10 @@ Public Class HKB_Capture_Crawler_Add_Journal_Element_Proc
             Dim ArrSearchBot_Record() As SearchBot_JournelSearchBot_Record = Nothing
             Dim myCount As Integer = 0
             ArrSearchBot_Record = v_SearchBot_Journel_Working.SearchBot_Record
-            ' If the journal holds no records and the array comes back as Nothing, this line
-            ' throws and the visit only reaches the error log.
+            ' If the journal holds no records the array comes back as Nothing, so it starts empty.
+            If ArrSearchBot_Record Is Nothing Then
+                ArrSearchBot_Record = New SearchBot_JournelSearchBot_Record() {}
+            End If
             myCount = ArrSearchBot_Record.Length - 1
             ' The array is copied into one that is a slot longer, and the new record goes in the
             ' last slot. For example, 5 records become 6, with the new one at index 5.
@@ -117,10 +119,13 @@ Public Class HKB_Capture_Crawler_Add_Journal_Element_Proc
             AddHandler serialize.UnknownNode, AddressOf serializer_UnknownNode
             AddHandler serialize.UnknownAttribute, AddressOf serializer_UnknownAttribute
 
-            ' Opening without the append flag truncates the file, so the serializer writes the
-            ' complete journal back on every visit.
-            writer = New StreamWriter(m_DataLocation)
+            ' The complete journal is serialized into memory first and then written back over the
+            ' file on every visit.
+            Dim buffer As New MemoryStream()
+            writer = New StreamWriter(buffer)
             serialize.Serialize(writer, v_SearchBot_Journel_Working)
+            writer.Flush()
+            File.WriteAllBytes(m_DataLocation, buffer.ToArray())
             If Not (reader Is Nothing) Then
                 reader.Dispose()
             End If
