@@ -99,12 +99,15 @@ Public Class HKB_Capture_Crawler_Update_CrawlerAgent_Proc
                 __CrawlerAgentRecord.CrawlerAgentRecordData = ArrCrawlerAgentRecordData
                 '-------------------------------
                 Dim [serialize] As XmlSerializer = Nothing
-                ' The writer below truncates the file, so the serializer must write the complete
+                ' The file is overwritten below, so the serializer must write the complete
                 ' list back.
                 [serialize] = New XmlSerializer(GetType(CrawlerAgentRecord))
                 '-------------------------------
-                writer = New StreamWriter(m_DataLocation)
+                Dim buffer As New MemoryStream()
+                writer = New StreamWriter(buffer)
                 [serialize].Serialize(writer, __CrawlerAgentRecord)
+                writer.Flush()
+                File.WriteAllBytes(m_DataLocation, buffer.ToArray())
                 '-----------------------
                 If Not (writer Is Nothing) Then
                     writer.Close()
