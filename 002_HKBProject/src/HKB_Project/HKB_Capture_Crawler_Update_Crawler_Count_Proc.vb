@@ -157,8 +157,8 @@ Public Class HKB_Capture_Crawler_Update_Crawler_Count_Proc
     Private Sub HKB_Capture_Crawler_Update_CrawlerCount_Error(ByVal m_ErrorLog_Path As String, ByVal m_ErrorMessage As String, ByVal m_StackTrace As String)
         Dim writer As StreamWriter = Nothing
         Try
-            Dim m_Date As Date = Date.Now.ToString("yyyy-MM-dd")
-            Dim m_Time As Date = Date.Now.ToString("HH:mm:ss")
+            Dim m_Date As String = Date.Now.ToString("yyyy-MM-dd")
+            Dim m_Time As String = Date.Now.ToString("HH:mm:ss")
             writer = New StreamWriter(m_ErrorLog_Path, True)
             writer.WriteLine(m_Date & " - " & m_Time & ": " & m_ErrorMessage & vbCrLf & "[" & m_StackTrace & "]")
             writer.Flush()
