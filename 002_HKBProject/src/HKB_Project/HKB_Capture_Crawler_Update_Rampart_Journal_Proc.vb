@@ -66,15 +66,15 @@ Public Class HKB_Capture_Crawler_Update_Rampart_Journal_Proc
             ' timestamps below are taken after the lock is held.
             Monitor.Enter(m_FileLock, lockTaken)
             '==========================================
-            Dim m_Date As Date = Date.Now.ToString("yyyy-MM-dd")
-            Dim m_Time As Date = Date.Now.ToString("HH:mm:ss")
+            Dim m_Date As String = Date.Now.ToString("yyyy-MM-dd")
+            Dim m_Time As String = Date.Now.ToString("HH:mm:ss")
             '-------------------------------
             Dim serializer As XmlSerializer = New XmlSerializer(GetType(RampartJournal))
 
             AddHandler serializer.UnknownNode, AddressOf serializer_UnknownNode
             AddHandler serializer.UnknownAttribute, AddressOf serializer_UnknownAttribute
 
-            ' Closed below before the writer opens and truncates the same file.
+            ' Closed below before the same file is rewritten.
             reader = New StreamReader(m_DataLocation)
             Dim m_RampartJournal As RampartJournal = Nothing
             m_RampartJournal = New RampartJournal()
@@ -110,15 +110,18 @@ Public Class HKB_Capture_Crawler_Update_Rampart_Journal_Proc
             m_RampartJournal.RampartRecord = aRampartRecord
             '===========
             Dim [serialize] As XmlSerializer = Nothing
-            ' The writer below truncates the file, so the full journal is serialized back on every
+            ' The file is rewritten below, so the full journal is serialized back on every
             ' call.
             [serialize] = New XmlSerializer(GetType(RampartJournal))
             '-------------------------------
             AddHandler [serialize].UnknownNode, AddressOf serializer_UnknownNode
             AddHandler [serialize].UnknownAttribute, AddressOf serializer_UnknownAttribute
             '-------------------------------
-            writer = New StreamWriter(m_DataLocation)
+            Dim m_Buffer As New MemoryStream()
+            writer = New StreamWriter(m_Buffer)
             [serialize].Serialize(writer, m_RampartJournal)
+            writer.Flush()
+            File.WriteAllBytes(m_DataLocation, m_Buffer.ToArray())
             '-----------------------
             If Not (reader Is Nothing) Then
                 reader.Dispose()
