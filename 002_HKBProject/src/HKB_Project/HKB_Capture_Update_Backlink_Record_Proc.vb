@@ -51,7 +51,7 @@ Public Class HKB_Capture_Update_Backlink_Record_Proc
 
             Dim BackLink_Website As String = Nothing
 
-            Dim search_Operator As String = "(?<Protocol>\w+):\/\/(?<Domain>[\w.]+\/?)\S*(?x)/"
+            Dim search_Operator As String = "(?<Protocol>\w+):\/\/(?<Domain>[\w.\-]+\/?)\S*(?x)/"
             ' A referrer of Nothing throws here, and the record is not written.
             Dim result As Match = Regex.Match(m_Raw_URLData, search_Operator)
             Dim protocol As String = result.Groups("Protocol").ToString.ToLower
