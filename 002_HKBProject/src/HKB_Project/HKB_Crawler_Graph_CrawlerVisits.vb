@@ -23,25 +23,30 @@ Public Class HKB_Crawler_Graph_CrawlerVisits
         ' exception. In that case the caller gets whichever image was last saved at this path.
         Dim Front_Image_URL As String = "~/cyneVik/HKB/images/HKB_CrawlerCount_BarGraph.png"
 
+        Dim chart_Landing_BarGraph As Chart = Nothing
+        Dim Font_Title As Drawing.Font = Nothing
+        Dim Font_Label As Drawing.Font = Nothing
+        Dim Font_Legend As Drawing.Font = Nothing
+
         Try
 
             Dim Graph_Color_Shadow_Light_XML As Color
             Dim Graph_Color_Shadow_Dark_XML As Color
 
-            Dim dtoday As DateTime = DateTime.Now.ToString("MM-dd-yyyy")
+            Dim dtoday As DateTime = DateTime.Today
 
             ' This must point to the same file as Front_Image_URL, or the page will show an image
             ' this method never writes. Change both together.
             Dim Image_Location As String = HttpContext.Current.Server.MapPath("~/cyneVik/HKB/images/HKB_CrawlerCount_BarGraph.png")
 
-            Dim Font_Title As New Drawing.Font("Arial", 15, FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte), False)
-            Dim Font_Label As New Drawing.Font("Arial", 12, FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte), False)
-            Dim Font_Legend As New Drawing.Font("Arial", 12, FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte), False)
+            Font_Title = New Drawing.Font("Arial", 15, FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte), False)
+            Font_Label = New Drawing.Font("Arial", 12, FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte), False)
+            Font_Legend = New Drawing.Font("Arial", 12, FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte), False)
 
             Dim Graph_Color_Shadow_Light As Color = ColorTranslator.FromHtml("#D3DFF0")
             Dim Graph_Color_Shadow_Dark As Color = ColorTranslator.FromHtml("#FFFFFF")
 
-            Dim chart_Landing_BarGraph As New Chart
+            chart_Landing_BarGraph = New Chart
 
             '----------------------------------------------------------------------------------
             'Add the required properties to the chart
@@ -237,6 +242,11 @@ Public Class HKB_Crawler_Graph_CrawlerVisits
 
         Catch ex As Exception
 
+        Finally
+            If chart_Landing_BarGraph IsNot Nothing Then chart_Landing_BarGraph.Dispose()
+            If Font_Title IsNot Nothing Then Font_Title.Dispose()
+            If Font_Label IsNot Nothing Then Font_Label.Dispose()
+            If Font_Legend IsNot Nothing Then Font_Legend.Dispose()
         End Try
 
         Return Front_Image_URL
