@@ -14,6 +14,8 @@ Namespace HKB_Project
 ''' as one PNG file shared by every caller.
 ''' </summary>
 Public Class HKB_Crawler_Graph_TimeLanded
+    Private Shared ReadOnly SaveLock As New Object()
+
     Public Sub New()
     End Sub
 
@@ -29,12 +31,13 @@ Public Class HKB_Crawler_Graph_TimeLanded
         ' Same file as chartfilepath, in app-relative form. The two strings must name one file.
         Dim cahrtfilePath_Web = "~/cyneVik/HKB/images/HKB_CrawlerCount_TimeGraph.png"
 
+        Dim font16Bold As New Font("Arial", 15, Drawing.FontStyle.Bold, GraphicsUnit.Pixel)
+        Dim font11 As New Font("Arial", 8, Drawing.FontStyle.Regular, GraphicsUnit.Pixel)
+        Dim font8 As New Font("Arial", 8, Drawing.FontStyle.Regular, GraphicsUnit.Pixel)
+
         Try
             Dim m_Count As Integer = 0
             Dim todaysdate As Date = Date.Today
-            Dim font16Bold As New Font("Arial", 15, Drawing.FontStyle.Bold, GraphicsUnit.Pixel)
-            Dim font11 As New Font("Arial", 8, Drawing.FontStyle.Regular, GraphicsUnit.Pixel)
-            Dim font8 As New Font("Arial", 8, Drawing.FontStyle.Regular, GraphicsUnit.Pixel)
 
             Dim BGColor_ADMIN_ADMINMenu As Color = System.Drawing.ColorTranslator.FromHtml("#D3DFF0")
             Dim BGColor_ADMIN_ADMINTopic As Color = System.Drawing.ColorTranslator.FromHtml("#FFFFFF")
@@ -254,13 +257,25 @@ Public Class HKB_Crawler_Graph_TimeLanded
 
             End With
             chart_CrawlerVisitsCount.Style.Add(HtmlTextWriterStyle.BackgroundColor, "Black")
-            ' Writes the PNG to disk, replacing the previous one. The application needs write
-            ' access to that images folder.
-            chart_CrawlerVisitsCount.SaveImage(chartfilepath, ChartImageFormat.Png)
+            ' Writes the PNG to a temporary file and then swaps it in for the previous one. The
+            ' application needs write access to that images folder.
+            SyncLock SaveLock
+                Dim tempfilepath As String = chartfilepath & "." & Guid.NewGuid().ToString("N") & ".tmp"
+                chart_CrawlerVisitsCount.SaveImage(tempfilepath, ChartImageFormat.Png)
+                If File.Exists(chartfilepath) Then
+                    File.Replace(tempfilepath, chartfilepath, Nothing)
+                Else
+                    File.Move(tempfilepath, chartfilepath)
+                End If
+            End SyncLock
             chart_CrawlerVisitsCount.Dispose()
             chart_CrawlerVisitsCount = Nothing
 
         Catch ex As Exception
+        Finally
+            font16Bold.Dispose()
+            font11.Dispose()
+            font8.Dispose()
         End Try
 
         Return cahrtfilePath_Web
