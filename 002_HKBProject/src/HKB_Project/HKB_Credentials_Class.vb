@@ -82,6 +82,10 @@ Public Class HKB_Credentials_Class
             credentials_Object = Nothing
 
         Catch ex As Exception
+            If Not (reader Is Nothing) Then
+                reader.Close()
+            End If
+            Record_Login_Class_Error(ex.Message.ToString, ex.StackTrace.ToString)
         End Try
 
         'Return value to calling script
