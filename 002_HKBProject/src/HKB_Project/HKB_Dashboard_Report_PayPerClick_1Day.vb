@@ -154,8 +154,8 @@ Public Class HKB_Dashboard_Report_PayPerClick_1Day
                     ' and the outer catch ends the whole report at that point.
                     ppCs(m_PayPerClick_Counter).Referrer.ecl_Refferer = center_eclipse_Url(hkbPayPerClickArray(m_i).URL_Referrer, 100)
                     ppCs(m_PayPerClick_Counter).Referrer.filtered = filter_RawData(hkbPayPerClickArray(m_i).URL_Referrer, hkbPayPerClickArray(m_i).SearchEngine)
-                    ppCs(m_PayPerClick_Counter).Referrer.q = HttpUtility.ParseQueryString(hkbPayPerClickArray(m_i).URL_Referrer).Get("q")
-                    ppCs(m_PayPerClick_Counter).Referrer.adUrl = HttpUtility.ParseQueryString(hkbPayPerClickArray(m_i).URL_Referrer).Get("adurl")
+                    ppCs(m_PayPerClick_Counter).Referrer.q = HttpUtility.ParseQueryString(hkbPayPerClickArray(m_i).URL_Referrer.Substring(hkbPayPerClickArray(m_i).URL_Referrer.IndexOf("?") + 1)).Get("q")
+                    ppCs(m_PayPerClick_Counter).Referrer.adUrl = HttpUtility.ParseQueryString(hkbPayPerClickArray(m_i).URL_Referrer.Substring(hkbPayPerClickArray(m_i).URL_Referrer.IndexOf("?") + 1)).Get("adurl")
                     ' For google.com, a "url" parameter replaces the raw, shortened and filtered
                     ' referrer with its own value. "rurl" is used only when there is no "url".
                     ' Other engines keep the referrer values set above.
@@ -163,7 +163,7 @@ Public Class HKB_Dashboard_Report_PayPerClick_1Day
 
                         Case "google.com"
                             Dim m_boolFoundURLDefinedKeywords As Boolean = False
-                            Dim m_NameValueCollection As NameValueCollection = HttpUtility.ParseQueryString(hkbPayPerClickArray(m_i).URL_Referrer)
+                            Dim m_NameValueCollection As NameValueCollection = HttpUtility.ParseQueryString(hkbPayPerClickArray(m_i).URL_Referrer.Substring(hkbPayPerClickArray(m_i).URL_Referrer.IndexOf("?") + 1))
                             If (Not (m_NameValueCollection.Item("q") Is Nothing)) Then
                                 ppCs(m_PayPerClick_Counter).Referrer.keywords = m_NameValueCollection.Item("q")
                             End If
@@ -195,7 +195,7 @@ Public Class HKB_Dashboard_Report_PayPerClick_1Day
                             End If
 
                         Case "googleads.g.doubleclick.net"
-                            Dim m_NameValueCollection As NameValueCollection = HttpUtility.ParseQueryString(hkbPayPerClickArray(m_i).URL_Referrer)
+                            Dim m_NameValueCollection As NameValueCollection = HttpUtility.ParseQueryString(hkbPayPerClickArray(m_i).URL_Referrer.Substring(hkbPayPerClickArray(m_i).URL_Referrer.IndexOf("?") + 1))
                             If (Not (m_NameValueCollection.Item("url") Is Nothing)) Then
                                 Dim m_temp_Keyword As String = Nothing
                                 If m_NameValueCollection.Item("url").Contains(",") Then
@@ -337,7 +337,7 @@ OptionGoogle:
                 keyphrase = "?q=" & m_Keyword
             End If
             If Not (m_RawData_Keyword Is Nothing) Then
-                keyphrase = keyphrase & "&" & "adurl=" & m_RawData_Keyword
+                keyphrase = keyphrase & IIf(keyphrase Is Nothing, "?", "&") & "adurl=" & m_RawData_Keyword
             End If
             If Not (keyphrase Is Nothing) Then
                 m_temp_Element = m_temp_Element & keyphrase
