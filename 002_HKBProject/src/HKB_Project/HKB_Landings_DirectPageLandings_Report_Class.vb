@@ -38,9 +38,10 @@ Public Class HKB_Landings_DirectPageLandings_Report_Class
 
 
 
+        Dim reader As XmlTextReader = Nothing
         Try
 
-            Dim reader As New XmlTextReader(m_LandingDataPath)
+            reader = New XmlTextReader(m_LandingDataPath)
             ' Stops the reader from fetching external entities or DTDs referenced by the file.
             reader.XmlResolver = Nothing
             Dim m_LandingRecordData As New LandingRecordData()
@@ -82,7 +83,7 @@ Public Class HKB_Landings_DirectPageLandings_Report_Class
             m_PageLandings_Count = m_stringList.Count
 
         Catch ex As Exception
-
+            If reader IsNot Nothing Then reader.Close()
         End Try
 
         Return m_PageLandings_Count
@@ -189,9 +190,10 @@ Public Class HKB_Landings_DirectPageLandings_Report_Class
                 Dim m_KeyWordArray() As String = Nothing
 
                 ' All keywords for a page were joined with ", " in the first pass. Here they are
-                ' split on "," and repeats are dropped, as is any part containing "[]". The rest
+                ' split on ",", each part is trimmed, and repeats are dropped, as is any part containing "[]". The rest
                 ' are sorted in the current culture's string order and rejoined.
                 m_KeyWordArray = stringKeywordList(i1).Split(",")
+                For k As Integer = 0 To m_KeyWordArray.Length - 1 : m_KeyWordArray(k) = m_KeyWordArray(k).Trim() : Next
 
 
                 For Each stringOne As String In m_KeyWordArray
