@@ -169,8 +169,8 @@ Public Class HKB_Landings_Landings_Report
                     m_SearchEngine = m_selectedRow(m_Index).SearchEngine
 
                     ' get rid of www. or search. in search engine
-                    m_SearchEngine = System.Text.RegularExpressions.Regex.Replace(m_SearchEngine, "www.", String.Empty, RegexOptions.IgnoreCase)
-                    m_SearchEngine = System.Text.RegularExpressions.Regex.Replace(m_SearchEngine, "search.", String.Empty, RegexOptions.IgnoreCase)
+                    m_SearchEngine = System.Text.RegularExpressions.Regex.Replace(m_SearchEngine, "^www\.", String.Empty, RegexOptions.IgnoreCase)
+                    m_SearchEngine = System.Text.RegularExpressions.Regex.Replace(m_SearchEngine, "^search\.", String.Empty, RegexOptions.IgnoreCase)
 
                     ' Preload with null values
                     ljRs(m_Count) = Nothing
@@ -304,7 +304,7 @@ Public Class HKB_Landings_Landings_Report
             End If
 
             If m_ad_query IsNot Nothing Then
-                m_query_String = m_query_String & "&adurl=" & m_ad_query
+                m_query_String = If(m_query_String Is Nothing, "?", m_query_String & "&") & "adurl=" & m_ad_query
             End If
         End If
 
