@@ -243,8 +243,9 @@ Public Class HKB_Dashboard_Report_Landings_1Day
         ' Add an event handler for unknown attributes.
         AddHandler m_Serializer.UnknownAttribute, New XmlAttributeEventHandler(AddressOf serializer_UnknownAttribute)
 
+        Dim reader As System.Xml.XmlTextReader = Nothing
         Try
-            Dim reader As New System.Xml.XmlTextReader(m_XML_FilePath)
+            reader = New System.Xml.XmlTextReader(m_XML_FilePath)
             Dim appObj As LandingJournelData = New LandingJournelData
             appObj = CType(m_Serializer.Deserialize(reader), LandingJournelData)
             reader.Close()
@@ -264,7 +265,9 @@ Public Class HKB_Dashboard_Report_Landings_1Day
             appObj = Nothing
 
         Catch ex As Exception
-
+            If Not reader Is Nothing Then
+                reader.Close()
+            End If
         End Try
         '***************************************************
         Return m_Count
@@ -284,8 +287,9 @@ Public Class HKB_Dashboard_Report_Landings_1Day
         ' Add an event handler for unknown attributes.
         AddHandler m_Serializer.UnknownAttribute, New XmlAttributeEventHandler(AddressOf serializer_UnknownAttribute)
 
+        Dim reader As System.Xml.XmlTextReader = Nothing
         Try
-            Dim reader As New System.Xml.XmlTextReader(m_XML_FilePath)
+            reader = New System.Xml.XmlTextReader(m_XML_FilePath)
             Dim appObj As LandingJournelData = New LandingJournelData
             appObj = CType(m_Serializer.Deserialize(reader), LandingJournelData)
             reader.Close()
@@ -323,8 +327,8 @@ Public Class HKB_Dashboard_Report_Landings_1Day
                     Dim m_SearchEngine As String = m_ElementArray(index).SearchEngine
                     ' The prefixes are stripped for display only. filter_RawData below is given
                     ' the unstripped name its case labels expect.
-                    m_SearchEngine = System.Text.RegularExpressions.Regex.Replace(m_SearchEngine, "www.", "", Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    m_SearchEngine = System.Text.RegularExpressions.Regex.Replace(m_SearchEngine, "search.", "", Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    m_SearchEngine = System.Text.RegularExpressions.Regex.Replace(m_SearchEngine, "^www\.", "", Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    m_SearchEngine = System.Text.RegularExpressions.Regex.Replace(m_SearchEngine, "^search\.", "", Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                     ljRs(m_RecordCount) = New structure_Dashboard_Landings_1Day
                     ljRs(m_RecordCount).m_LandingPage = m_LandingPage
@@ -351,6 +355,9 @@ Public Class HKB_Dashboard_Report_Landings_1Day
             appObj = Nothing
             ex_result = 0
         Catch ex As Exception
+            If Not reader Is Nothing Then
+                reader.Close()
+            End If
             ex_result = 1
         End Try
         Return ex_result
@@ -399,7 +406,7 @@ Public Class HKB_Dashboard_Report_Landings_1Day
             m_RightPortion = m_RawData.Substring(m_Start)
         ElseIf m_Start2 > 0 Then
             m_LeftPortion = m_RawData.Substring(0, m_Start2)
-            m_RightPortion = m_RawData.Substring(m_Start2)
+            m_RightPortion = m_RawData.Substring(m_Start2 + 1)
         Else
             m_LeftPortion = m_RawData.ToLower
         End If
