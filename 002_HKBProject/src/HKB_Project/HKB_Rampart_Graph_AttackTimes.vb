@@ -16,6 +16,8 @@ Namespace HKB_Project
 ''' </summary>
 Public Class HKB_Rampart_Graph_AttackTimes
 
+    Private Shared ReadOnly chartFileLock As New Object()
+
 #Region "Draw Bar Graph"
 
     ''' <summary>
@@ -26,6 +28,10 @@ Public Class HKB_Rampart_Graph_AttackTimes
         ' Must name the same file as strFilePath below. This one is the URL handed back to the
         ' caller; strFilePath is the disk path that is written.
         Dim RampartFilePath As String = "~/cyneVik/HKB/images/HKB_Rampart_AttackTime.png"
+        Dim mychart As Chart = Nothing
+        Dim titleFont As Font = Nothing
+        Dim textFont As Font = Nothing
+        Dim fontBailey As Font = Nothing
         Try
             Dim dt As DateTime = DateTime.Now
             Dim myDateString As String = dt.ToString("MM-dd-yyyy")
@@ -39,9 +45,9 @@ Public Class HKB_Rampart_Graph_AttackTimes
             ''''''''''''''''''''''''''''''''''''''''''''
             ''''''''''Fonts'''''''''''''''''''''''''''''
             ''''''''''''''''''''''''''''''''''''''''''''
-            Dim titleFont As New Font("Arial", 15, FontStyle.Bold, GraphicsUnit.Pixel, 0, False)
-            Dim textFont As New Font("Arial", 8, FontStyle.Regular, GraphicsUnit.Pixel, 0, False)
-            Dim fontBailey As New Font("Arial", 8, FontStyle.Regular, GraphicsUnit.Pixel, 0, False)
+            titleFont = New Font("Arial", 15, FontStyle.Bold, GraphicsUnit.Pixel, 0, False)
+            textFont = New Font("Arial", 8, FontStyle.Regular, GraphicsUnit.Pixel, 0, False)
+            fontBailey = New Font("Arial", 8, FontStyle.Regular, GraphicsUnit.Pixel, 0, False)
 
             Dim navy = ColorTranslator.FromHtml("#D3DFF0")
             Dim white = ColorTranslator.FromHtml("#FFFFFF")
@@ -49,7 +55,7 @@ Public Class HKB_Rampart_Graph_AttackTimes
             ''''''''''''''''''''''''''''''''''''''''''''
             ''''''''''Create Chart'''''''''''''''''''''
             ''''''''''''''''''''''''''''''''''''''''''''
-            Dim mychart As New Chart
+            mychart = New Chart
             With mychart
 
                 'define chart
@@ -305,7 +311,9 @@ Public Class HKB_Rampart_Graph_AttackTimes
             ''''''''''''''''''''''''''''''''''''''''''''
             ''''''''''Save Chart'''''''''''''''''''''''
             ''''''''''''''''''''''''''''''''''''''''''''
-            mychart.SaveImage(strFilePath, ChartImageFormat.Png)
+            SyncLock chartFileLock
+                mychart.SaveImage(strFilePath, ChartImageFormat.Png)
+            End SyncLock
             mychart.Dispose()
 
             'Release the chart object.
@@ -313,6 +321,19 @@ Public Class HKB_Rampart_Graph_AttackTimes
 
         Catch ex As Exception
 
+        Finally
+            If mychart IsNot Nothing Then
+                mychart.Dispose()
+            End If
+            If titleFont IsNot Nothing Then
+                titleFont.Dispose()
+            End If
+            If textFont IsNot Nothing Then
+                textFont.Dispose()
+            End If
+            If fontBailey IsNot Nothing Then
+                fontBailey.Dispose()
+            End If
         End Try
 
         Return RampartFilePath
