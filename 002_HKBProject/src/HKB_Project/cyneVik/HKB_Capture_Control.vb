@@ -153,7 +153,7 @@ Namespace HKB_Project.cyneVik
                     .Style.Add(HtmlTextWriterStyle.BackgroundImage, My_CaptureBackground)
                     .Style.Add(HtmlTextWriterStyle.TextAlign, "center")
                     .Style.Add("background-position", "left center")
-                    .Style.Add("backgound-repeat", "repeat-x")
+                    .Style.Add("background-repeat", "repeat-x")
                 End With
                 Me.Controls.Add(panelContainer)
 
@@ -277,7 +277,7 @@ Namespace HKB_Project.cyneVik
             End Select
             ''Try to see if the Crawler can be detected
             Dim module_SearchCrawler_Detected As Boolean = False
-            module_SearchCrawler_Detected = Me.Context.Request.Browser.Crawler
+            module_SearchCrawler_Detected = Me.Context IsNot Nothing AndAlso Me.Context.Request.Browser.Crawler
 
             Dim commentline01 As LiteralControl = New LiteralControl
             commentline01.Text = "<!-- HKB Project Retail Version 2013 for ASP.NET 4.0 -->" & vbNewLine
@@ -301,7 +301,7 @@ Namespace HKB_Project.cyneVik
                     .Style.Add(HtmlTextWriterStyle.Position, "relative")
                     .Style.Add(HtmlTextWriterStyle.BackgroundImage, My_CaptureBackground)
                     .Style.Add("background-position", "left center")
-                    .Style.Add("backgound-repeat", "repeat-x")
+                    .Style.Add("background-repeat", "repeat-x")
                 End With
                 Me.Controls.Add(panelContainer)
 
@@ -370,7 +370,7 @@ Namespace HKB_Project.cyneVik
             End If
             ' Only panelContainer is written here, so the two comment literals added above do not
             ' reach the design-time output.
-            panelContainer.RenderControl(writer)
+            If HKB_ShowCaptureProgram = True Then panelContainer.RenderControl(writer)
         End Sub
 
         ''' <summary>
@@ -459,7 +459,7 @@ Namespace HKB_Project.cyneVik
                     m_Domain_Name = Detector_SearchEngine()
                     ' If Search Engine is not empty and then record browser info
 
-                    If m_Domain_Name <> "-" Or m_Domain_Name <> "--" Then
+                    If m_Domain_Name <> "-" And m_Domain_Name <> "--" Then
 
                         'Record the Browser Information
                         Dim SearchBrowser_Class As New HKB_Capture_Browser_Class
