@@ -167,7 +167,7 @@ Partial Public Class HKB_Crawler_Report
                 .Style.Add(HtmlTextWriterStyle.FontWeight, "bold")
                 .Style.Add(HtmlTextWriterStyle.Cursor, "pointer")
 
-                .Text = Crawlers_All_Statistics(Ctr).Bot_NameVersion
+                .Text = HttpUtility.HtmlEncode(Crawlers_All_Statistics(Ctr).Bot_NameVersion)
                 .Attributes.Add("onclick", "expand_CS_SBN_All_FolderContainer('_panel_CR_SBN_All_Folder_Container_" & Ctr.ToString & "', '_lbl_CR_SBN_All_Slider_Field_" & Ctr.ToString & "', " & Ctr.ToString & ");")
                 .ToolTip = "Click to show or hide these records"
 
