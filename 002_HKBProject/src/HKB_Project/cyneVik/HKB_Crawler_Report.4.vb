@@ -56,7 +56,7 @@ Namespace HKB_Project.cyneVik
                     .Style.Add(HtmlTextWriterStyle.FontSize, "0.80em")
                     .Style.Add(HtmlTextWriterStyle.FontWeight, "bold")
                     .Style.Add(HtmlTextWriterStyle.Cursor, "pointer")
-                    .Text = bot_Control(bot_Next_Ctr).Bot_NameVersion
+                    .Text = System.Web.HttpUtility.HtmlEncode(bot_Control(bot_Next_Ctr).Bot_NameVersion)
                     .Attributes.Add("onclick", "expand_CS_SBN_Ask_FolderContainer('_panel_CR_SBN_ASK_Folder_Container_" & bot_Next_Ctr.ToString() & "', '_lbl_CR_SBN_ASK_Slider_Field_" & bot_Next_Ctr.ToString() & "', " & bot_Next_Ctr.ToString() & ");")
                     .ToolTip = "Click to show or hide these records"
                 End With
