@@ -329,7 +329,7 @@ Partial Public Class HKB_Crawler_Report
                         With cell_SBN_VisitPageName
                             ' The landing page link and the page-count cell share this row; the
                             ' raw-data row below spans the full width under them.
-                            .ColumnSpan = 3
+                            .ColumnSpan = 2
                             .Style.Add(HtmlTextWriterStyle.Width, "90%")
                             .Style.Add(HtmlTextWriterStyle.Height, "26px;")
                             .Style.Add(HtmlTextWriterStyle.TextAlign, "left")
