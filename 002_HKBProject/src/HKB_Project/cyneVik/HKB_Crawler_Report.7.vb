@@ -392,7 +392,7 @@ Partial Public Class HKB_Crawler_Report
                     CStr(virtualJournel_7DayResults(i).VisitDate) & " - " & virtualJournel_7DayResults(i).VisitTime.TimeOfDay.ToString() & _
                     ", " & "<span style=""color: Orange;"">" & HttpUtility.HtmlEncode(virtualJournel_7DayResults(i).BotName) & "</span>" & _
                     ": " & _
-                    "<a href=""" & HttpUtility.HtmlAttributeEncode(virtualJournel_7DayResults(i).BotHelpUrl) & """ target=""_blank"" class=""[" & CssStyle_PageLinks & "]"" style=""color: white; text-decoration: underline;"">" & _
+                    "<a href=""" & HttpUtility.HtmlAttributeEncode(virtualJournel_7DayResults(i).BotHelpUrl) & """ target=""_blank"" class=""" & CssStyle_PageLinks & """ style=""color: white; text-decoration: underline;"">" & _
                     HttpUtility.HtmlEncode(virtualJournel_7DayResults(i).BotNameVersion) & "</a>" & _
                     ", " & _
                     "<span style=""color: " & Text_FontColor & ";"">" & _
