@@ -2170,11 +2170,16 @@ Namespace HKB_Project.cyneVik
         End Sub
 
         ''' <summary>
-        ''' On the first request only, this sends signed-out visitors to the login page. It then
-        ''' fills the counts, rank, dates and graph images.
+        ''' On every request, this sends signed-out visitors to the login page. On the first
+        ''' request it then fills the counts, rank, dates and graph images.
         ''' </summary>
         Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
             MyBase.OnLoad(e)
+
+            ' Only signed in users may view the dashboard, on postbacks as well
+            If HttpContext.Current.Session("HKB_Login") Is Nothing OrElse HttpContext.Current.Session("HKB_Login") = False Then
+                HttpContext.Current.Response.Redirect("HKB_Login.aspx")
+            End If
 
             ' Everything below runs only on the first request; postbacks rebuild the controls in
             ' OnInit without repeating this block.
@@ -2211,7 +2216,7 @@ Namespace HKB_Project.cyneVik
 
                 landings = New HKB_Landings_Class()
                 totalLandings = landings.get_TotalLanding_Count()
-                Me.lbl_HKB_Landing_PageLandings.Text = String.Format("{0:#,###}", totalLandings)
+                Me.lbl_HKB_Landing_PageLandings.Text = String.Format("{0:#,##0}", totalLandings)
 
                 Dim startDate As DateTime
                 Dim today As DateTime
