@@ -41,6 +41,7 @@ Public Class HKB_Keyword_Class
             Me.make_LandingJournel_XMLFile()
             m_Exists = True
         End If
+        Return m_Exists
     End Function
     ''' <summary>
     ''' Each folder is checked and then created, parent before child. Any failure jumps to the
@@ -333,8 +334,8 @@ Public Class HKB_Keyword_Class
         Dim m_FilePathName As String = Nothing
         Dim m_StreamWriter As StreamWriter = Nothing
         Try
-            Dim m_Date As DateTime = Nothing
-            Dim m_Time As DateTime = Nothing
+            Dim m_Date As String = Nothing
+            Dim m_Time As String = Nothing
 
             m_FilePathName = m_HttpContext.Server.MapPath("~/cyneVik/HKB/logs/HKB_Keyword_Class_Errors.txt")
 
