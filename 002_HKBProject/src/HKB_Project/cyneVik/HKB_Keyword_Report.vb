@@ -643,7 +643,7 @@ Public Class HKB_Keyword_Report
             .Style.Add(HtmlTextWriterStyle.TextAlign, "right")
             .Style.Add(HtmlTextWriterStyle.PaddingRight, "5px")
             .Style.Add(HtmlTextWriterStyle.BackgroundImage, cs.GetWebResourceUrl(ScriptTyp, "HKB_Project.img_Keywords_ChartsGraphs.png"))
-            .Style.Add("backgound-position", "left center")
+            .Style.Add("background-position", "left center")
             .Style.Add("background-repeat", "no-repeat")
         End With
         _HKB_Graph_Image_container_title_row.Controls.Add(_HKB_Graph_Image_container_Left_Title_Cell)
@@ -768,7 +768,7 @@ Public Class HKB_Keyword_Report
             .Style.Add(HtmlTextWriterStyle.TextAlign, "right")
             .Style.Add(HtmlTextWriterStyle.PaddingRight, "5px")
             .Style.Add(HtmlTextWriterStyle.BackgroundImage, cs.GetWebResourceUrl(ScriptTyp, "HKB_Project.img_Keywords_DataReports.png"))
-            .Style.Add("backgound-position", "left center")
+            .Style.Add("background-position", "left center")
             .Style.Add("background-repeat", "no-repeat")
         End With
         _HKB_BaseHybridLayout_Container_Sub_TR_Head.Controls.Add(td_HKB_Report_Label_Container)
@@ -1670,22 +1670,22 @@ Public Class HKB_Keyword_Report
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
         MyBase.OnLoad(e)
 
+        ' Check the login state kept in the session before displaying.
+        Dim HKB_Password As String = Nothing
+
+        If HttpContext.Current.Session("HKB_Login") IsNot Nothing Then
+            If HttpContext.Current.Session("HKB_Login") = False Then
+                HttpContext.Current.Response.Redirect("HKB_Login.aspx")
+            Else
+                HKB_Password = CStr(HttpContext.Current.Session("HKB_Q1"))
+            End If
+        Else
+            ' redirect user to a new location.
+            HttpContext.Current.Response.Redirect("HKB_Login.aspx")
+        End If
+
         ' IF NOT POSTBACK DO NOT RUN
         If Page.IsPostBack = False Then
-
-            ' Check the login state kept in the session before displaying.
-            Dim HKB_Password As String = Nothing
-
-            If HttpContext.Current.Session("HKB_Login") IsNot Nothing Then
-                If HttpContext.Current.Session("HKB_Login") = False Then
-                    HttpContext.Current.Response.Redirect("HKB_Login.aspx")
-                Else
-                    HKB_Password = CStr(HttpContext.Current.Session("HKB_Q1"))
-                End If
-            Else
-                ' redirect user to a new location.
-                HttpContext.Current.Response.Redirect("HKB_Login.aspx")
-            End If
 
             ' Load default panel that is shown
             Me.panel_KeywordStatistics_RawData.Visible = True
