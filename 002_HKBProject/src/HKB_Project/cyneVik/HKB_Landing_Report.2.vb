@@ -535,7 +535,7 @@ Namespace HKB_Project.cyneVik
             ' ## GRAPH: Landing Count - Time Graph
             img_LandingCount_LandingTime_Graph = New Image
             With img_LandingCount_LandingTime_Graph
-                .ID = ID & "_ img_LandingCount_LandingTime_Graph"
+                .ID = ID & "_img_LandingCount_LandingTime_Graph"
                 ' Application-relative path, resolved when the page renders. The file must be
                 ' present on disk for the graph to show.
                 .ImageUrl = "~/cyneVik/HKB/images/HKB_LandingCount_TimeGraph.png"
