@@ -235,7 +235,7 @@ Partial Public Class HKB_Landing_Report
             Dim keywordPanel_Content As New Panel
             With keywordPanel_Content
                 .Attributes.Add("id", "_panel_DPL_Keyword_Content" & i.ToString)
-                .CssClass = "div._dpl_keyword_content"
+                .CssClass = "_dpl_keyword_content"
                 .Style.Add(HtmlTextWriterStyle.Width, "95%")
                 .Style.Add(HtmlTextWriterStyle.TextAlign, "left")
                 .Style.Add(HtmlTextWriterStyle.Margin, "10px")
