@@ -305,9 +305,9 @@ Namespace HKB_Project.cyneVik
 
 
                         If landingStructures(x).Referrer.keywords IsNot Nothing Then
-                            .Text = "[" & landingStructures(x).Referrer.keywords & "]"
+                            .Text = "[" & HttpUtility.HtmlEncode(landingStructures(x).Referrer.keywords) & "]"
                         Else
-                            .Text = "[" & landingStructures(x).Campaign & "]"
+                            .Text = "[" & HttpUtility.HtmlEncode(landingStructures(x).Campaign) & "]"
                         End If
 
                     End With
@@ -367,7 +367,7 @@ Namespace HKB_Project.cyneVik
                             .Style.Add(HtmlTextWriterStyle.Color, Text_FontColor)
                             .Style.Add(HtmlTextWriterStyle.FontSize, "0.75em")
                             .Style.Add(HtmlTextWriterStyle.FontWeight, "normal")
-                            .Text = landingStructures(x).Referrer.filtered
+                            .Text = HttpUtility.HtmlEncode(landingStructures(x).Referrer.filtered)
                             .NavigateUrl = link_NavigateUrl(landingStructures(x).Referrer.raw_Referrer)
                             .Target = "_blank"
                             .ToolTip = "Click to investigate " & landingStructures(x).Referrer.filtered
@@ -381,7 +381,7 @@ Namespace HKB_Project.cyneVik
                             .Style.Add(HtmlTextWriterStyle.Color, Text_FontColor)
                             .Style.Add(HtmlTextWriterStyle.FontSize, "0.75em")
 
-                            .Text = landingStructures(x).Referrer.filtered
+                            .Text = HttpUtility.HtmlEncode(landingStructures(x).Referrer.filtered)
                         End With
 
                         cell_Keyword_HyperLink.Controls.Add(label_Keyword_SearchEngine)
