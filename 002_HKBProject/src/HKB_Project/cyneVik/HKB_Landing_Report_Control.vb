@@ -78,7 +78,7 @@ Partial Public Class HKB_Landing_Report
 
         ' This branch sets the flag to True before showing the splash, so the splash runs once per
         ' session per False value.
-        If Not Me.Context.Session("SplashScreen") Is Nothing Then
+        If Me.Context IsNot Nothing AndAlso Me.Context.Session("SplashScreen") IsNot Nothing Then
             If Me.Context.Session("SplashScreen") = False Then
                 Me.Context.Session.Add("SplashScreen", True)
                 Call module_HKB_SplashScreen()
