@@ -253,8 +253,9 @@ Public Class HKB_Landings_Class
             End If
 
         Catch ex As Exception
-            ' Failures here are not logged. The function returns whatever had been summed before
+            ' Failures here are logged. The function returns whatever had been summed before
             ' the error, or 0 if the file could not be read.
+            record_LandingClass_Error(ex.Message.ToString, ex.StackTrace.ToString)
             If m_reader IsNot Nothing Then
                 m_reader.Close()
                 m_reader.Dispose()
@@ -574,6 +575,10 @@ Public Class HKB_Landings_Class
         Dim blend As New System.Drawing.Drawing2D.ColorBlend(2)
         Dim blue As Color = ColorTranslator.FromHtml("#3399CC")
         Dim white As Color = ColorTranslator.FromHtml("#3366FF")
+        Dim mFont8 As New System.Drawing.Font("Arial", 8, FontStyle.Regular)
+        Dim mFont10 As New System.Drawing.Font("Arial", 10, FontStyle.Regular)
+        Dim mFont10Bold As New System.Drawing.Font("Arial", 10, FontStyle.Bold)
+        Dim mFont11 As New System.Drawing.Font("Arial", 11, FontStyle.Regular)
 
         For mX_Grid = 0 To (mSearchPathCount.Length - 1)
 
@@ -684,14 +689,14 @@ Public Class HKB_Landings_Class
             Canvas.FillRectangle(linearBrush, mBoxWidth * mX_Grid + 45, 385 - mBarHights, mTime_Bar_Height, mBarHights)
             ' The label x is 23*h + 44 + 20/5, so hour 0 prints at 48; y 390 puts it just below
             ' the axis at 387.
-            Canvas.DrawString(mGraphTimes(mX_Grid), New System.Drawing.Font("Arial", 10, FontStyle.Regular), _
+            Canvas.DrawString(mGraphTimes(mX_Grid), mFont10, _
                               Brushes.White, CSng((mBoxWidth * mX_Grid + 44) + mTime_Bar_Height / 5), 390)
             ' Only the busiest hour or hours get their count printed, in the left margin level
             ' with the bar top. Hours that tie for the maximum print the same text at the same
             ' spot.
             If mSearchPathCount(mX_Grid) = Grid_Inversing Then
                 'Draw numbers on graph '
-                Canvas.DrawString(mSearchPathCount(mX_Grid).ToString, New System.Drawing.Font("Arial", 11, FontStyle.Regular), _
+                Canvas.DrawString(mSearchPathCount(mX_Grid).ToString, mFont11, _
                                    Brushes.White, 0, CInt(390 - mBarHights))
             End If
 
@@ -700,7 +705,7 @@ Public Class HKB_Landings_Class
             ' 6; a maximum of 13 labels none.
             If mSearchPathCount(mX_Grid) = (Grid_Inversing / 2) Then
                 'Draw numbers on graph '
-                Canvas.DrawString(mSearchPathCount(mX_Grid).ToString, New System.Drawing.Font("Arial", 11, FontStyle.Regular), _
+                Canvas.DrawString(mSearchPathCount(mX_Grid).ToString, mFont11, _
                                    Brushes.White, 0, CInt(390 - mBarHights))
             End If
 
@@ -708,29 +713,30 @@ Public Class HKB_Landings_Class
             Canvas.DrawLine(Pens.BlueViolet, 40, 10, 40, 387)
             Canvas.DrawLine(Pens.BlueViolet, 40, 387, 600, 387)
             linearBrushBounds = Nothing
+            linearBrush.Dispose()
             linearBrush = Nothing
 
         Next
 
         ' y 375 puts the 11-point zero beside the bar baseline at 385.
-        Canvas.DrawString("0", New System.Drawing.Font("Arial", 11, FontStyle.Regular), _
+        Canvas.DrawString("0", mFont11, _
                                    Brushes.White, 0, 375)
 
-        Canvas.DrawString("[         US Morning Hours        ]", New System.Drawing.Font("Arial", 8, FontStyle.Regular), _
+        Canvas.DrawString("[         US Morning Hours        ]", mFont8, _
                                   Brushes.White, 45, 410)
 
         ' Starts at x 230, beside the start of the hour-8 column (23*8 + 45 = 229).
-        Canvas.DrawString("[            US Business Hours            ]", New System.Drawing.Font("Arial", 8, FontStyle.Regular), _
+        Canvas.DrawString("[            US Business Hours            ]", mFont8, _
                                   Brushes.White, 230, 410)
 
         ' Starts at x 452, just left of the hour-18 column at 459.
-        Canvas.DrawString("[  US Prime Time Hours ]", New System.Drawing.Font("Arial", 8, FontStyle.Regular), _
+        Canvas.DrawString("[  US Prime Time Hours ]", mFont8, _
                                   Brushes.White, 452, 410)
-        Canvas.DrawString("0 -", New System.Drawing.Font("Arial", 11, FontStyle.Regular), _
+        Canvas.DrawString("0 -", mFont11, _
                           Brushes.White, 0, 375)
 
         'Draw Title on graph '
-        Canvas.DrawString("Search Engine Page Landings by Time of Day", New System.Drawing.Font("Arial", 10, FontStyle.Bold), _
+        Canvas.DrawString("Search Engine Page Landings by Time of Day", mFont10Bold, _
                           Brushes.White, 140, 20)
 
         'Save image and cleanup the Bitmap
@@ -738,8 +744,9 @@ Public Class HKB_Landings_Class
             'File Location '
             m_background_Image.Save(HttpContext.Current.Server.MapPath("~/cyneVik/HKB/images/HKB_LandingCount_TimeGraph.png"), ImageFormat.Png)
         Catch ex As Exception
-            ' A failed save is not logged. The bitmap is disposed here and set to Nothing so the
+            ' A failed save is logged. The bitmap is disposed here and set to Nothing so the
             ' check below skips a second dispose.
+            record_LandingClass_Error(ex.Message.ToString, ex.StackTrace.ToString)
             m_background_Image.Dispose()
             m_background_Image = Nothing
         End Try
@@ -747,6 +754,11 @@ Public Class HKB_Landings_Class
         If Canvas IsNot Nothing Then
             Canvas.Dispose()
         End If
+
+        mFont8.Dispose()
+        mFont10.Dispose()
+        mFont10Bold.Dispose()
+        mFont11.Dispose()
 
         If m_background_Image IsNot Nothing Then
 
