@@ -802,7 +802,7 @@ Namespace HKB_Project.cyneVik
             Dim tbl_Login_Form_Password_Label_Cell As New TableCell
             With tbl_Login_Form_Password_Label_Cell
                 .Style.Add(HtmlTextWriterStyle.Width, "30%")
-                .Style.Add(HtmlTextWriterStyle.Height, "36x")
+                .Style.Add(HtmlTextWriterStyle.Height, "36px")
                 .Style.Add(HtmlTextWriterStyle.TextAlign, "right")
                 .Style.Add(HtmlTextWriterStyle.PaddingRight, "5px")
             End With
@@ -824,7 +824,7 @@ Namespace HKB_Project.cyneVik
             Dim tbl_Login_Form_Password_TextField_Cell As New TableCell
             With tbl_Login_Form_Password_TextField_Cell
                 .Style.Add(HtmlTextWriterStyle.Width, "70%")
-                .Style.Add(HtmlTextWriterStyle.Height, "36x")
+                .Style.Add(HtmlTextWriterStyle.Height, "36px")
                 .Style.Add(HtmlTextWriterStyle.TextAlign, "left")
                 .Style.Add(HtmlTextWriterStyle.PaddingLeft, "5px")
             End With
