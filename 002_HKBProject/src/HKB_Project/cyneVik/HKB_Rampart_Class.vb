@@ -50,6 +50,7 @@ Public Class HKB_Rampart_Class
             file_Exists = True
         End If
         '################
+        result = does_RampartRecord_XMLExist()
         Return result
     End Function
 #End Region
@@ -344,8 +345,11 @@ Public Class HKB_Rampart_Class
 
             myXMLReader = New XmlTextReader(myIISPath)
             Dim myLandingJournel_Array As New LandingJournelData
-            myLandingJournel_Array = DirectCast(mySerializer.Deserialize(myXMLReader), LandingJournelData)
-            myXMLReader.Close()
+            Try
+                myLandingJournel_Array = DirectCast(mySerializer.Deserialize(myXMLReader), LandingJournelData)
+            Finally
+                myXMLReader.Close()
+            End Try
 
             ' The journal stays on the instance after the graph is drawn.
             MyLandingJournel = myLandingJournel_Array.LandingJournel
@@ -583,19 +587,19 @@ Public Class HKB_Rampart_Class
             a_Brush.InterpolationColors = MyColorBlend
 
             myGraphics.FillRectangle(a_Brush, x_Offset * Block_Counter + 45, 385 - bar_Height, barWidth, bar_Height)
-            myGraphics.DrawString(x_Text(Block_Counter), New Font("Arial", 10, FontStyle.Regular), Brushes.White, x_Offset * Block_Counter + 44 + (barWidth / 5), 390)
+            draw_GraphText(myGraphics, x_Text(Block_Counter), 10, FontStyle.Regular, x_Offset * Block_Counter + 44 + (barWidth / 5), 390)
 
             '################################
             'Define Max Bar Height.
             If myHourCount(Block_Counter) = MyMaxHourCount Then
 
-                myGraphics.DrawString(myHourCount(Block_Counter).ToString(), New Font("Arial", 11, FontStyle.Regular), Brushes.White, 0, 390 - bar_Height)
+                draw_GraphText(myGraphics, myHourCount(Block_Counter).ToString(), 11, FontStyle.Regular, 0, 390 - bar_Height)
 
             End If
             '################################
             If myHourCount(Block_Counter) = MyMaxHourCount / 2 Then
 
-                myGraphics.DrawString(myHourCount(Block_Counter).ToString(), New Font("Arial", 11, FontStyle.Regular), Brushes.White, 0, 390 - bar_Height)
+                draw_GraphText(myGraphics, myHourCount(Block_Counter).ToString(), 11, FontStyle.Regular, 0, 390 - bar_Height)
 
             End If
             '################################    
@@ -603,30 +607,37 @@ Public Class HKB_Rampart_Class
             myGraphics.DrawLine(Pens.BlueViolet, 40, 387, 600, 387)
             '################################
             a_Rectangle = Nothing
+            a_Brush.Dispose()
             a_Brush = Nothing
         Next
 
 
-        myGraphics.DrawString("0", New Font("Arial", 11, FontStyle.Regular), Brushes.White, 0, 375)
+        draw_GraphText(myGraphics, "0", 11, FontStyle.Regular, 0, 375)
 
-        myGraphics.DrawString("[         US Morning Hours        ]", New Font("Arial", 8, FontStyle.Regular), Brushes.White, 45, 410)
-        myGraphics.DrawString("[            US Business Hours            ]", New Font("Arial", 8, FontStyle.Regular), Brushes.White, 230, 410)
-        myGraphics.DrawString("[  US Prime Time Hours ]", New Font("Arial", 8, FontStyle.Regular), Brushes.White, 452, 410)
-        myGraphics.DrawString("0 -", New Font("Arial", 12, FontStyle.Regular), Brushes.White, 0, 375)
-        myGraphics.DrawString("Rampart Protection by Time of Day", New Font("Arial", 11, FontStyle.Bold), Brushes.White, 160, 20)
+        draw_GraphText(myGraphics, "[         US Morning Hours        ]", 8, FontStyle.Regular, 45, 410)
+        draw_GraphText(myGraphics, "[            US Business Hours            ]", 8, FontStyle.Regular, 230, 410)
+        draw_GraphText(myGraphics, "[  US Prime Time Hours ]", 8, FontStyle.Regular, 452, 410)
+        draw_GraphText(myGraphics, "0 -", 12, FontStyle.Regular, 0, 375)
+        draw_GraphText(myGraphics, "Rampart Protection by Time of Day", 11, FontStyle.Bold, 160, 20)
 #End Region
-        ' A failed save is neither logged nor reported.
+        ' A failed save is logged but not reported to the caller.
         Try
             'Save New Image
-            MyImage.Save(HttpContext.Current.Server.MapPath("\cyneVik\HKB\images\RampartCount_TimeGraph.png"), Imaging.ImageFormat.Png)
+            MyImage.Save(HttpContext.Current.Server.MapPath("~/cyneVik/HKB/images/RampartCount_TimeGraph.png"), Imaging.ImageFormat.Png)
         Catch ex As Exception
-
+            Record_Rampart_Error(ex.Message.ToString, ex.StackTrace.ToString)
         End Try
 
         ' The Graphics is released before the bitmap it draws on.
         myGraphics.Dispose()
         MyImage.Dispose()
         '################################
+    End Sub
+
+    Private Sub draw_GraphText(ByVal myGraphics As Graphics, ByVal myText As String, ByVal mySize As Single, ByVal myStyle As FontStyle, ByVal x As Single, ByVal y As Single)
+        Using myFont As New Font("Arial", mySize, myStyle)
+            myGraphics.DrawString(myText, myFont, Brushes.White, x, y)
+        End Using
     End Sub
 #End Region
 
@@ -661,8 +672,11 @@ Public Class HKB_Rampart_Class
             'Deserialize the Data
             myXMLReader = New XmlTextReader(myIISPath)
             Dim RampartRecord_Array As New RampartData
-            RampartRecord_Array = DirectCast(mySerializer.Deserialize(myXMLReader), RampartData)
-            myXMLReader.Close()
+            Try
+                RampartRecord_Array = DirectCast(mySerializer.Deserialize(myXMLReader), RampartData)
+            Finally
+                myXMLReader.Close()
+            End Try
             myXMLReader = Nothing
             rampart_RampartRecord = RampartRecord_Array.RampartRecord
             myLoop_Size = rampart_RampartRecord.GetLength(0)
@@ -717,8 +731,11 @@ Public Class HKB_Rampart_Class
             'Deserialize the Data
             myXMLReader = New XmlTextReader(myIISPath)
             Dim myArray_Array As New RampartData
-            myArray_Array = DirectCast(mySerializer.Deserialize(myXMLReader), RampartData)
-            myXMLReader.Close()
+            Try
+                myArray_Array = DirectCast(mySerializer.Deserialize(myXMLReader), RampartData)
+            Finally
+                myXMLReader.Close()
+            End Try
             myXMLReader = Nothing
             myArray = myArray_Array.RampartRecord
             myLoop_Size = myArray.GetLength(0)
