@@ -58,7 +58,7 @@ Public Class HKB_Capture_Update_Keyword_Record_Proc
             ' only when it was actually taken. An Exit Sub inside the Try still runs that Finally.
             Monitor.Enter(s_FileLock, obj_Lock)
             Dim x_Int As Integer = 0
-            Dim x_Create_Landing_Record As Boolean = False
+            Dim x_Create_Landing_Record As Boolean = True
             Dim x_Found_Record As Boolean = False
             Dim x_Create_Keyword_Record As Boolean = False
             Dim oXmlSerializer_Read As XmlSerializer = Nothing
@@ -86,8 +86,8 @@ Public Class HKB_Capture_Update_Keyword_Record_Proc
             Dim x_Count As Integer = Nothing
             Dim x_Landing_Record_Int As Integer = 0
             ' Page names match case-insensitively, and only the first matching record is used.
-            ' With no landing records the loop never runs, neither flag is set, and the file is
-            ' left unchanged.
+            ' With no landing records the loop never runs, the create flag keeps its initial True,
+            ' and a new landing record is added.
             For x_Landing_Record_Int = 0 To x_LandingRecords_Length - 1
                 x_LandingPage = x_LandingRecords(x_Landing_Record_Int).LandingPage
                 x_SearchEngine = x_LandingRecords(x_Landing_Record_Int).SearchEngine
@@ -508,10 +508,10 @@ Public Class HKB_Capture_Update_LandingRecord_Proc
             ' Taken once before the loop, so the stored date and time are those of this update.
             Dim x_Date_Now As String = System.DateTime.Now.ToString("yyyy-MM-dd")
             Dim x_Time_Now As String = System.DateTime.Now.ToString("HH:mm:ss")
-            Dim x_Create_Record As Boolean = False
+            Dim x_Create_Record As Boolean = True
             Dim oLandingRecordDataLandingRecord_Int As Integer
             ' Only the first case-insensitive page match is updated. With no records the loop
-            ' never runs, x_Create_Record stays False, and the file is rewritten without a new
+            ' never runs, x_Create_Record stays True, and the file is rewritten with a new
             ' record.
             For oLandingRecordDataLandingRecord_Int = 0 To oLandingRecordDataLandingRecord_Length - 1
                 x_LandingPage = oLandingRecordDataLandingRecord(oLandingRecordDataLandingRecord_Int).LandingPage
