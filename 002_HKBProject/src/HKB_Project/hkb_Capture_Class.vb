@@ -77,7 +77,7 @@ Public Class HKB_Capture_Update_Keyword_Record_Proc
             End If
             Dim x_LandingRecords() As Landing_Keyword_DataLanding_Record = Nothing
             x_LandingRecords = landing_keyword_data_Obj.Landing_Record
-            Dim x_LandingRecords_Length As Int32 = x_LandingRecords.Length
+            Dim x_LandingRecords_Length As Int32 = If(x_LandingRecords Is Nothing, 0, x_LandingRecords.Length)
             Dim x_LandingPage As String = Nothing
             Dim x_SearchEngine As String = Nothing
             Dim x_Date As Date = Nothing
@@ -495,7 +495,7 @@ Public Class HKB_Capture_Update_LandingRecord_Proc
             End If
             Dim oLandingRecordDataLandingRecord() As LandingRecordDataLandingRecord = Nothing
             oLandingRecordDataLandingRecord = oLandingRecordData.LandingRecord
-            Dim oLandingRecordDataLandingRecord_Length As Int32 = oLandingRecordDataLandingRecord.Length
+            Dim oLandingRecordDataLandingRecord_Length As Int32 = If(oLandingRecordDataLandingRecord Is Nothing, 0, oLandingRecordDataLandingRecord.Length)
             Dim x_LandingPage As String = Nothing
             Dim x_SearchEngine As String = Nothing
             Dim x_KeywordString As String = Nothing
