@@ -77,7 +77,7 @@ Public Class HKB_Capture_Add_LandingJournal_Element_Proc
             Collection_Of_LandingJournelDataLandingJournel = Journel.LandingJournel 'ASSIGN ALL JOURNEL elements/XML-nodes TO ARRAY
             ' The old length is the new last slot after the resize. For example, 12 entries grow
             ' to 13 and the new entry goes at index 12.
-            index = Collection_Of_LandingJournelDataLandingJournel.Length
+            index = If(Collection_Of_LandingJournelDataLandingJournel Is Nothing, 0, Collection_Of_LandingJournelDataLandingJournel.Length)
             Array.Resize(Collection_Of_LandingJournelDataLandingJournel, index + 1) 'RESIZE TO INCREASE ELEMENT OF THE ARRAY
             Collection_Of_LandingJournelDataLandingJournel(index) = New LandingJournelDataLandingJournel 'CREATE ANEW ELEMENT/XML-Node
             Collection_Of_LandingJournelDataLandingJournel(index).LandingPage = m_LandingPage

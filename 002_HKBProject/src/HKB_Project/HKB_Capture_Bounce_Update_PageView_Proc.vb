@@ -73,7 +73,7 @@ Public Class HKB_Capture_Bounce_Update_PageView_Proc
             bounce_count = 0
             bounce_data_count = 0
             idx = 0
-            b_found = False
+            b_found = True
             serializer_rd = Nothing
             serializer_rd = New XmlSerializer(GetType(BounceRateData))
             AddHandler serializer_rd.UnknownNode, _
@@ -91,6 +91,7 @@ Public Class HKB_Capture_Bounce_Update_PageView_Proc
 
             bounce_record = Nothing
             bounce_record = bounce_data.BounceRateRecord
+            If bounce_record Is Nothing Then bounce_record = New BounceRateDataBounceRateRecord() {}
             bounce_data_count = bounce_record.GetLength(0)
 
             ''Find out if the Page Exists
@@ -142,8 +143,8 @@ Public Class HKB_Capture_Bounce_Update_PageView_Proc
                 End If
             Next idx
 
-            ' Reached only when no record matched. b_found stays False when the file holds no
-            ' records, so an empty file gets no first entry.
+            ' Reached only when no record matched. b_found keeps its initial True when the file
+            ' holds no records, so an empty file gets its first entry.
             If (b_found = True) Then
                 'Add the LandingPage and Set the Bounce Count
                 Dim ltemp() As BounceRateDataBounceRateRecord = Nothing

@@ -57,7 +57,7 @@ Namespace HKB_Project
                 If fileStreamReader IsNot Nothing Then fileStreamReader.Close()
 
 
-                Dim isLandingPageAccountedFor As Boolean = False
+                Dim isLandingPageAccountedFor As Boolean = True
                 Dim l_i As Integer = 0
                 Dim l_j As Integer = 0
                 Dim l_FoundIndex As Integer = Nothing
@@ -71,9 +71,10 @@ Namespace HKB_Project
                 Dim l_newPageDetails As Boolean = Nothing
                 Dim l_BounceRateRecord As BounceRateDataBounceRateRecord()
                 l_BounceRateRecord = Nothing
-                ' If the file holds no records, the loop never runs and the flag stays False. In
-                ' that case nothing is added and nothing is written.
+                ' If the file holds no records, the loop never runs and the flag keeps its initial
+                ' True, so the page's first record is added.
                 l_BounceRateRecord = bounceRateRecord.BounceRateRecord
+                If l_BounceRateRecord Is Nothing Then l_BounceRateRecord = New BounceRateDataBounceRateRecord() {}
                 l_NewArraySize = l_BounceRateRecord.Length
                 For l_i = 0 To l_NewArraySize - 1
                     l_LandingPage = l_BounceRateRecord(l_i).LandingPage

@@ -76,6 +76,7 @@ Public Class HKB_Capture_Crawler_Update_CrawlerAgent_Proc
             Dim myCount As Integer
             '-------------------------------
             ArrCrawlerAgentRecordData = __CrawlerAgentRecord.CrawlerAgentRecordData
+            If ArrCrawlerAgentRecordData Is Nothing Then ArrCrawlerAgentRecordData = New CrawlerAgentRecordCrawlerAgentRecordData() {}
             myCount = ArrCrawlerAgentRecordData.Length
             '---------------------
             For n As Integer = 0 To myCount - 1

@@ -90,7 +90,7 @@ Public Class HKB_Capture_Crawler_Update_Rampart_Journal_Proc
             aRampartRecord = m_RampartJournal.RampartRecord
             ' myCount is the length before resizing, so it is also the index of the new slot. For
             ' example, 10 records become 11, with the new one at index 10.
-            myCount = aRampartRecord.Length
+            myCount = If(aRampartRecord Is Nothing, 0, aRampartRecord.Length)
             '------------------
             Array.Resize(aRampartRecord, myCount + 1)
             '----------------

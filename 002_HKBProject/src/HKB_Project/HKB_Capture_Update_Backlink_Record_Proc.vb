@@ -75,7 +75,7 @@ Public Class HKB_Capture_Update_Backlink_Record_Proc
             Collection_Of_BackLinks = QueryStringSet.BackLink_Record 'INSTANTIATE TEMP ARRAY. ASSIGN ALL CUSTOME XML TAGS TO TEMP ARRAY Journals.JournelData() 
             ' For this one-dimensional array GetLength(0) equals Length. For example, 7 records
             ' grow to 8 and the new one goes at index 7.
-            Dim index As Integer = Collection_Of_BackLinks.GetLength(0)
+            Dim index As Integer = If(Collection_Of_BackLinks Is Nothing, 0, Collection_Of_BackLinks.GetLength(0))
             Array.Resize(Collection_Of_BackLinks, index + 1) 'RESIZE INCREASE TEMP ARRAY FROM array_starting_index TO PROPER VISITOR ARRAY.
             BackLinkRateCount = Collection_Of_BackLinks.GetLength(0)
             Collection_Of_BackLinks(BackLinkRateCount - 1) = New HKB_BackLinkBackLink_Record 'CREATE ANEW ELEMENT/XML-Node
