@@ -440,6 +440,11 @@ Namespace HKB_Project.cyneVik
         Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
             MyBase.OnLoad(e)
 
+            ' Only signed in users may view the report, on postbacks as well
+            If HttpContext.Current.Session("HKB_Login") Is Nothing OrElse HttpContext.Current.Session("HKB_Login") = False Then
+                HttpContext.Current.Response.Redirect("HKB_Login.aspx")
+            End If
+
             'Set references to this page
             Dim csm As ClientScriptManager = Page.ClientScript
             Dim cstype As Type = Me.GetType

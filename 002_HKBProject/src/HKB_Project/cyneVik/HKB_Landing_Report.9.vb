@@ -87,6 +87,12 @@ Namespace HKB_Project.cyneVik
 #Region "generate the display"
         Protected Overrides Sub OnLoad(ByVal e As EventArgs)
             MyBase.OnLoad(e)
+
+            ' Only signed in users may view the report, on postbacks as well
+            If HttpContext.Current.Session("HKB_Login") Is Nothing OrElse HttpContext.Current.Session("HKB_Login") = False Then
+                HttpContext.Current.Response.Redirect("HKB_Login.aspx")
+            End If
+
             ' This whole block runs only on the first request. Postbacks change panels and charts
             ' through the button handlers below.
             If Page.IsPostBack = False Then

@@ -2250,13 +2250,18 @@ Namespace HKB_Project.cyneVik
 #End Region
 #Region "Event Handlers"
         ''' <summary>
-        ''' Login check and first-load setup. A missing HKB_Login session value, or one equal to
-        ''' False, sends the browser to HKB_Login.aspx, which is resolved relative to the current
-        ''' page's path. Response.Redirect ends the response, so nothing below runs for those
-        ''' visitors. Postbacks skip this whole block.
+        ''' Login check on every request, and first-load setup. A missing HKB_Login session value,
+        ''' or one equal to False, sends the browser to HKB_Login.aspx, which is resolved relative
+        ''' to the current page's path. Response.Redirect ends the response, so nothing below runs
+        ''' for those visitors. Postbacks skip the setup.
         ''' </summary>
         Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
             MyBase.OnLoad(e)
+
+            ' Only signed in users may view the report, on postbacks as well
+            If HttpContext.Current.Session("HKB_Login") Is Nothing OrElse HttpContext.Current.Session("HKB_Login") = False Then
+                HttpContext.Current.Response.Redirect("HKB_Login.aspx")
+            End If
 
             'Check Server Session for Login
             If (Not Page.IsPostBack) Then
