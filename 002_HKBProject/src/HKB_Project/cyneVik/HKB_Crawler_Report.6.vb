@@ -73,7 +73,7 @@ Namespace HKB_Project.cyneVik
                     .Style.Add(HtmlTextWriterStyle.FontSize, "0.80em")
                     .Style.Add(HtmlTextWriterStyle.FontWeight, "bold")
                     .Style.Add(HtmlTextWriterStyle.Cursor, "pointer")
-                    .Text = rptData(r).Bot_NameVersion
+                    .Text = HttpUtility.HtmlEncode(rptData(r).Bot_NameVersion)
                     .Attributes.Add("onclick", "expand_CS_SBN_Google_FolderContainer('_panel_CR_SBN_GOOGLE_Folder_Container_" + r.ToString() + "', '_lbl_CR_SBN_GOOGLE_Slider_Field_" + r.ToString() + "', " + r.ToString + ");")
                     .ToolTip = "Click to show or hide these records"
                 End With

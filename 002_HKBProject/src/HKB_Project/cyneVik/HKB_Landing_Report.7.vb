@@ -496,7 +496,7 @@ Namespace HKB_Project.cyneVik
                         .Style.Add(HtmlTextWriterStyle.Color, Text_FontColor)
                         .Style.Add(HtmlTextWriterStyle.FontSize, "0.75em")
                         .Style.Add(HtmlTextWriterStyle.FontWeight, "normal")
-                        .Text = lstruct_Backlinks(ll_LoopCounter).Referrer.ecl_Refferer
+                        .Text = HttpUtility.HtmlEncode(lstruct_Backlinks(ll_LoopCounter).Referrer.ecl_Refferer)
                         If is_Web_Url(lstruct_Backlinks(ll_LoopCounter).Referrer.raw_Referrer) Then
                             .NavigateUrl = lstruct_Backlinks(ll_LoopCounter).Referrer.raw_Referrer
                         End If
