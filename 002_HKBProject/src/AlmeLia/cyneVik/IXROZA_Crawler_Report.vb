@@ -422,7 +422,7 @@ Partial Public Class HKB_Crawler_Report
                             With td_FolderContainerDataContainer_Row1_Cell1
 
                                 ' Add Style Properites
-                                .ColumnSpan = 3
+                                .ColumnSpan = 2
                                 .Style.Add(HtmlTextWriterStyle.Width, "90%")
                                 .Style.Add(HtmlTextWriterStyle.Height, "26px;")
                                 .Style.Add(HtmlTextWriterStyle.TextAlign, "left")

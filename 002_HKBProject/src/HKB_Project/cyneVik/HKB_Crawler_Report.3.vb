@@ -306,7 +306,7 @@ Partial Public Class HKB_Crawler_Report
                         Dim td_All_CrawlerStatistics_Report_Content_PageHeader As TableCell
                         td_All_CrawlerStatistics_Report_Content_PageHeader = New TableCell
                         With td_All_CrawlerStatistics_Report_Content_PageHeader
-                            .ColumnSpan = 3
+                            .ColumnSpan = 2
                             .Style.Add(HtmlTextWriterStyle.Width, "90%")
                             .Style.Add(HtmlTextWriterStyle.Height, "26px;")
                             .Style.Add(HtmlTextWriterStyle.TextAlign, "left")

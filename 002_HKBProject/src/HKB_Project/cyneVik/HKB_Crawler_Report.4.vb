@@ -211,7 +211,7 @@ Namespace HKB_Project.cyneVik
                             'Table and Cell - Landing Page URL
                             Dim tCell_Landing_Page As New Web.UI.WebControls.TableCell
                             With tCell_Landing_Page
-                                .ColumnSpan = 3
+                                .ColumnSpan = 2
                                 .Style.Add(HtmlTextWriterStyle.Width, "90%")
                                 .Style.Add(HtmlTextWriterStyle.Height, "26px;")
                                 .Style.Add(HtmlTextWriterStyle.TextAlign, "left")

@@ -206,7 +206,7 @@ Namespace HKB_Project.cyneVik
                             tbl_GoogleWrapper.Controls.Add(tr_GoogleLink_DisplayWrapper)
                             Dim td_GoogleLink_Display As TableCell = New TableCell
                             With td_GoogleLink_Display
-                                .ColumnSpan = 3
+                                .ColumnSpan = 2
                                 .Style.Add(HtmlTextWriterStyle.Width, "90%")
                                 .Style.Add(HtmlTextWriterStyle.Height, "26px;")
                                 .Style.Add(HtmlTextWriterStyle.TextAlign, "left")
