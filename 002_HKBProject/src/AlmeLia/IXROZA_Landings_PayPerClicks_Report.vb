@@ -330,7 +330,7 @@ Public Class IXROZA_Landings_PayPerClicks_Report
             End If
         ElseIf index02 > 0 Then
             base_Url = m_RawData.Substring(0, index02)
-            query_String = m_RawData.Substring(index02)
+            query_String = m_RawData.Substring(index02 + 1)
         Else
             ' Without a split point the whole input is returned lowercased; otherwise the base
             ' keeps its case.

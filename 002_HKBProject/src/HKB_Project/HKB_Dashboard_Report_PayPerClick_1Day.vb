@@ -286,15 +286,15 @@ Public Class HKB_Dashboard_Report_PayPerClick_1Day
         Dim m_index2 As Integer
         m_index = m_RawData.IndexOf("?")
         m_index2 = m_RawData.IndexOf("#")
-        ' The URL is split at "?" only when there is no "#". When a "#" is present, the split is
-        ' at "#", even if a "?" comes earlier.
-        If (m_index > 0) And (m_index2 = -1) Then
+        ' The URL is split at "?" when no "#" comes before it, and the query ends at a "#".
+        ' Otherwise a "#" past position 0 is the split, and the query follows it.
+        If (m_index > 0) And (m_index2 = -1 Or m_index2 > m_index) Then
             m_temp_PagfeFileName_Portion = m_RawData.Substring(0, m_index)
-            m_QueryString_Portion = m_RawData.Substring(m_index)
+            m_QueryString_Portion = m_RawData.Substring(m_index).Split("#"c)(0)
         Else
             If m_index2 > 0 Then
                 m_temp_PagfeFileName_Portion = m_RawData.Substring(0, m_index2)
-                m_QueryString_Portion = m_RawData.Substring(m_index2)
+                m_QueryString_Portion = m_RawData.Substring(m_index2 + 1)
             Else
                 m_temp_PagfeFileName_Portion = m_RawData.ToLower
             End If

@@ -266,16 +266,16 @@ Public Class HKB_Landings_Landings_Report
         m_Middle = m_RawData.IndexOf("?")
         m_poundMiddle = m_RawData.IndexOf("#")
 
-        ' Splits at "#" when one is present after position 0, otherwise at "?". The base is
-        ' lower-cased only when neither split applies.
-        If m_Middle > 0 And m_poundMiddle = -1 Then
+        ' Splits at "?" when no "#" comes before it, the query ending at a "#"; otherwise at a
+        ' "#" after position 0. The base is lower-cased only when neither split applies.
+        If m_Middle > 0 And (m_poundMiddle = -1 Or m_poundMiddle > m_Middle) Then
 
             m_INDEX_eclipse = m_RawData.Substring(0, m_Middle)
-            m_Array_eclipse = m_RawData.Substring(m_Middle)
+            m_Array_eclipse = m_RawData.Substring(m_Middle).Split("#"c)(0)
         Else
             If m_poundMiddle > 0 Then
                 m_INDEX_eclipse = m_RawData.Substring(0, m_poundMiddle)
-                m_Array_eclipse = m_RawData.Substring(m_poundMiddle)
+                m_Array_eclipse = m_RawData.Substring(m_poundMiddle + 1)
             Else
                 m_INDEX_eclipse = m_RawData.ToLower()
             End If

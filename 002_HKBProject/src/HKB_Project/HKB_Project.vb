@@ -385,9 +385,9 @@ Public Class HKB_Dashboard_Report_Landings_1Day
         Return m_Result
     End Function
     ''' <summary>
-    ''' Reduces a search URL to its path plus its search term and ad target. When the URL has a "#"
-    ''' past position 0, the query is taken from there; otherwise it starts at the first "?". With
-    ''' neither, the whole URL comes back lowercased.
+    ''' Reduces a search URL to its path plus its search term and ad target. The query starts at
+    ''' the first "?" and ends at a "#"; without a "?" before it, a "#" past position 0 starts
+    ''' it. With neither, the whole URL comes back lowercased.
     ''' </summary>
     Private Function filter_RawData(m_RawData As String, ByVal m_SearchEngine As String) As String
         Dim m_Result As String = Nothing
@@ -401,9 +401,9 @@ Public Class HKB_Dashboard_Report_Landings_1Day
 
         Dim m_Start As Integer = m_RawData.IndexOf("?")
         Dim m_Start2 As Integer = m_RawData.IndexOf("#")
-        If m_Start > 0 And m_Start2 = -1 Then
+        If m_Start > 0 And (m_Start2 = -1 Or m_Start2 > m_Start) Then
             m_LeftPortion = m_RawData.Substring(0, m_Start)
-            m_RightPortion = m_RawData.Substring(m_Start)
+            m_RightPortion = m_RawData.Substring(m_Start).Split("#"c)(0)
         ElseIf m_Start2 > 0 Then
             m_LeftPortion = m_RawData.Substring(0, m_Start2)
             m_RightPortion = m_RawData.Substring(m_Start2 + 1)
@@ -433,7 +433,7 @@ Public Class HKB_Dashboard_Report_Landings_1Day
                 m_MiddlePortion = "?q=" & m_Center_Search
             End If
             If Not m_Center_Ad Is Nothing Then
-                m_MiddlePortion += "&adurl=" & m_Center_Ad
+                m_MiddlePortion = If(m_MiddlePortion Is Nothing, "?", m_MiddlePortion & "&") & "adurl=" & m_Center_Ad
             End If
             If Not m_MiddlePortion Is Nothing Then
                 m_Result &= m_MiddlePortion
