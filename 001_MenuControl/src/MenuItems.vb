@@ -446,10 +446,10 @@ Public Class MenuItem_CollectionEditor
 
     Default Public Property Item(ByVal index As Boolean) As MenuItems
         Get
-            Return DirectCast(List(index), MenuItems)
+            Return DirectCast(List(Convert.ToInt32(index)), MenuItems)
         End Get
         Set(ByVal Value As MenuItems)
-            List(index) = Value
+            List(Convert.ToInt32(index)) = Value
         End Set
     End Property
 

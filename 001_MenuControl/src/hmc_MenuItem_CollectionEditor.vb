@@ -89,15 +89,14 @@ Public Class hmc_MenuItem_CollectionEditor
         End Set
     End Property
     ''' <summary>
-    ''' CInt(False) is 0 and CInt(True) is -1, so False reads the first item and True falls outside
-    ''' the list.
+    ''' False reads the first item and True the second.
     ''' </summary>
     Default Public Property Item(ByVal index As Boolean) As hmc_MenuItems
         Get
-            Return (CType(MyBase.List.Item(CInt(index)), hmc_MenuItems))
+            Return (CType(MyBase.List.Item(Convert.ToInt32(index)), hmc_MenuItems))
         End Get
         Set(ByVal value As hmc_MenuItems)
-            MyBase.List.Item(CInt(index)) = value
+            MyBase.List.Item(Convert.ToInt32(index)) = value
         End Set
     End Property
 #End Region
