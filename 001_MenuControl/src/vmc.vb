@@ -488,7 +488,7 @@ Public Class vmc
                         _TableCell_MenuItemSubMenuIndicator.Controls.Add(_GroupPanelSplitter)
 
                         ' redefine the original menutableitem cells width to account for the submenu indicator
-                        _MenuItemTableCell_SubMenuCheck.Width = nMenuItem_ItemWidth - 16
+                        _MenuItemTableCell_SubMenuCheck.Width = Math.Max(nMenuItem_ItemWidth - 16, 0)
                     End If
 
                 Else
@@ -998,7 +998,7 @@ Public Class vmc
 
             'If the item width is set larger than the width, set it to the size of the menu
             If nMenuItem_ItemWidth >= Width.Value Then
-                nMenuItem_ItemWidth = Width.Value - 2
+                nMenuItem_ItemWidth = CInt(Math.Max(Width.Value - 2, 0))
             End If
 
 
@@ -1108,7 +1108,7 @@ Public Class vmc
                     _TableCell_MenuItemSubMenuIndicator.Controls.Add(_GroupPanelSplitter)
 
                     ' redefine the original menutableitem cells width to account for the submenu indicator
-                    _MenuItemTableCell_SubMenuCheck.Width = nMenuItem_ItemWidth - 12
+                    _MenuItemTableCell_SubMenuCheck.Width = Math.Max(nMenuItem_ItemWidth - 12, 0)
                 End If
 
             Else

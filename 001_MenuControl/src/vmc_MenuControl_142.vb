@@ -1315,7 +1315,7 @@ Public Class vmc_MenuControl_142
 
             'test the width of the menu item itself
             If CType(mi_MenuItem_ItemWidth, Double) >= Me.Width.Value Then
-                mi_MenuItem_ItemWidth = CInt(Me.Width.Value - 2)
+                mi_MenuItem_ItemWidth = CInt(Math.Max(Me.Width.Value - 2, 0))
             End If
 
             'New menu item in the table
