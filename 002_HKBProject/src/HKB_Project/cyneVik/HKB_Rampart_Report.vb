@@ -645,7 +645,7 @@ Namespace HKB_Project.cyneVik
                 .Style.Add(HtmlTextWriterStyle.TextAlign, "right")
                 .Style.Add(HtmlTextWriterStyle.PaddingRight, "5px")
                 .Style.Add(HtmlTextWriterStyle.BackgroundImage, page_One.GetWebResourceUrl(WebControl_Type, "HKB_Project.img_Rampart_ChartsGraphs.png"))
-                .Style.Add("backgound-position", "left center")
+                .Style.Add("background-position", "left center")
                 .Style.Add("background-repeat", "no-repeat")
             End With
             'Add the content to the TableRow
@@ -965,7 +965,7 @@ Namespace HKB_Project.cyneVik
                 .Style.Add(HtmlTextWriterStyle.TextAlign, "right")
                 .Style.Add(HtmlTextWriterStyle.PaddingRight, "5px")
                 .Style.Add(HtmlTextWriterStyle.BackgroundImage, page_One.GetWebResourceUrl(WebControl_Type, "HKB_Project.img_Rampart_DataReports.png"))
-                .Style.Add("backgound-position", "left center")
+                .Style.Add("background-position", "left center")
                 .Style.Add("background-repeat", "no-repeat")
             End With
             'Add the content to the TableRow
