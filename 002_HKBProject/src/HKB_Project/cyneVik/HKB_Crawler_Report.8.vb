@@ -534,10 +534,9 @@ Namespace HKB_Project.cyneVik
                     Dim nPagesCrawled As Integer = 0
                     nPagesCrawled = crawlers_class.Get_CrawlerCount()
 
-                    ' The custom format drops the group separator below one thousand and prints
-                    ' nothing at all for zero. For example, 1234567 shows as "1,234,567", 950 as
-                    ' "950", and 0 leaves the label blank.
-                    lbl_HKB_Landing_CrawlerVisits.Text = String.Format("{0:#,###}", nPagesCrawled)
+                    ' The custom format drops the group separator below one thousand. For
+                    ' example, 1234567 shows as "1,234,567", 950 as "950", and 0 as "0".
+                    lbl_HKB_Landing_CrawlerVisits.Text = String.Format("{0:#,##0}", nPagesCrawled)
 
 #End Region
 
@@ -545,9 +544,8 @@ Namespace HKB_Project.cyneVik
                     'Initialize value
                     Dim nTotalPageHits As Integer = 0
                     nTotalPageHits = crawlers_class.Get_CrawlerPageVisits()
-                    ' Same format as the visit count, so a zero page-hit count also shows as an
-                    ' empty label.
-                    lbl_HKB_Landing_PagesCrawled.Text = String.Format("{0:#,###}", nTotalPageHits)
+                    ' Same format as the visit count.
+                    lbl_HKB_Landing_PagesCrawled.Text = String.Format("{0:#,##0}", nTotalPageHits)
 
 #End Region
                     crawlers_class = Nothing

@@ -146,10 +146,9 @@ Namespace HKB_Project.cyneVik
 
                 Dim tl As New HKB_Landings_Class
                 Dim landing_Count As Integer = tl.get_TotalLanding_Count
-                ' The custom "#,###" format renders zero as an empty string, not "0". The group
-                ' separator comes from the current culture; under en-US, 1234567 shows as
-                ' "1,234,567".
-                lbl_HKB_Landing_PageLandings.Text = String.Format("{0:#,###}", landing_Count)
+                ' The group separator comes from the current culture; under en-US, 1234567 shows
+                ' as "1,234,567", and zero as "0".
+                lbl_HKB_Landing_PageLandings.Text = String.Format("{0:#,##0}", landing_Count)
                 ' The start date feeds both the rank calculation and the date label at the end of
                 ' this block.
                 Dim start_date As Date = tl.get_StartDate

@@ -2303,9 +2303,9 @@ Namespace HKB_Project.cyneVik
                 'GET Attack Rampart_Attack_Count
                 Dim rampartAttackCount As Integer = 0
                 rampartAttackCount = newRampartHKB_Class.Get_RampartAttack_Count
-                ' The "#,###" format prints nothing for zero and groups thousands using the thread
-                ' culture. For example, 0 gives "" and 1234 gives "1,234" under en-US.
-                Me.lbl_HKB_Rampart_AttackCount.Text = String.Format("{0:#,###}", rampartAttackCount)
+                ' The "#,##0" format groups thousands using the thread culture. For example, 0
+                ' gives "0" and 1234 gives "1,234" under en-US.
+                Me.lbl_HKB_Rampart_AttackCount.Text = String.Format("{0:#,##0}", rampartAttackCount)
 
                 'Get last attackDate
                 Dim lastAttackDate As String = Nothing
