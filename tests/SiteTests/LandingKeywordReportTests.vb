@@ -19,8 +19,8 @@ Public Class LandingKeywordReportTests
         Return "<LandingJournel><LandingPage>http://localhost" & page & "</LandingPage><SearchEngine>google.com</SearchEngine><Keyword_String>" & keywords & "</Keyword_String><Raw_Data>https://www.google.com/search?q=" & keywords & "</Raw_Data><Date>" & Day(offset) & "</Date><Time>10:00:00</Time><Index>1</Index><Source_IPAddress>10.0.0.1</Source_IPAddress></LandingJournel>"
     End Function
 
-    Private Shared Function Paid(campaign As String, offset As Integer) As String
-        Return "<PayPerClick_Record><SearchEngine>google.com</SearchEngine><Campaign>" & campaign & "</Campaign><URL_Referrer>https://www.google.com/aclk?gclid=" & campaign & "</URL_Referrer><LandingPage>/shop.aspx</LandingPage><DateLanded>" & Day(offset) & "</DateLanded><TimeLanded>10:00:00</TimeLanded><IPAddress>10.0.0.2</IPAddress></PayPerClick_Record>"
+    Private Shared Function Paid(campaign As String, offset As Integer, Optional query As String = Nothing) As String
+        Return "<PayPerClick_Record><SearchEngine>google.com</SearchEngine><Campaign>" & campaign & "</Campaign><URL_Referrer>https://www.google.com/aclk?" & If(query, "gclid=" & campaign) & "</URL_Referrer><LandingPage>/shop.aspx</LandingPage><DateLanded>" & Day(offset) & "</DateLanded><TimeLanded>10:00:00</TimeLanded><IPAddress>10.0.0.2</IPAddress></PayPerClick_Record>"
     End Function
 
     Private Shared Function Link(site As String, offset As Integer) As String
@@ -38,7 +38,7 @@ Public Class LandingKeywordReportTests
               "<BounceRateRecord><LandingPage>localhost/shop.aspx</LandingPage><LandingCount>4</LandingCount><BounceCount>1</BounceCount><PageViews>9</PageViews></BounceRateRecord>" &
               "<BounceRateRecord><LandingPage>localhost/blog.aspx</LandingPage><LandingCount>2</LandingCount><BounceCount>2</BounceCount><PageViews>2</PageViews></BounceRateRecord>")
         Write("LandingJournel.xml", "LandingJournelData", Journal("/shop.aspx", "red shoes", 0) & Journal("/blog.aspx", "shoe care", -3) & Journal("/old.aspx", "old news", -12))
-        Write("PayPerClick.xml", "HKB_PayPerClick", Paid("spring-sale", 0) & Paid("winter-sale", -12))
+        Write("PayPerClick.xml", "HKB_PayPerClick", Paid("spring-sale", 0) & Paid("winter-sale", -12) & Paid("ad-only", 0, "adurl=http://shop.example/"))
         Write("BackLink.xml", "HKB_BackLink", Link("partner.example.org", -1) & Link("old.example.org", -12))
         Write("LandingKeyword.xml", "Landing_Keyword_Data", Keywords("/shop.aspx", "red shoes", "blue shoes") & Keywords("/about.aspx", "") & Keywords(LongPage, "spring collection"))
     End Sub
@@ -53,6 +53,8 @@ Public Class LandingKeywordReportTests
             Dim paidText As String = PageText(Click(client, Landing, html, "HKB_Landing_ib_SE_PayPerClicks_Count"))
             Assert.Contains("[spring-sale]", paidText)
             Assert.DoesNotContain("winter-sale", paidText)
+            ' An ad target without a search term still opens the query.
+            Assert.Contains("https://www.google.com/aclk?adurl=http://shop.example/", paidText)
             Dim linkText As String = PageText(Click(client, Landing, html, "HKB_Landing_ib_SE_BackLinks_Count"))
             Assert.Contains("[partner.example.org]", linkText)
             Assert.DoesNotContain("old.example.org", linkText)
