@@ -29,11 +29,10 @@ Public Class HKB_Crawler_Graph_TimeLanded
         ' Physical path for SaveImage. Each call overwrites this same file.
         Dim chartfilepath As String = HttpContext.Current.Server.MapPath("~/cyneVik/HKB/images/HKB_CrawlerCount_TimeGraph.png")
         ' Same file as chartfilepath, in app-relative form. The two strings must name one file.
-        Dim cahrtfilePath_Web = "~/cyneVik/HKB/images/HKB_CrawlerCount_TimeGraph.png"
+        Dim chartfilePath_Web = "~/cyneVik/HKB/images/HKB_CrawlerCount_TimeGraph.png"
 
-        Dim font16Bold As New Font("Arial", 15, Drawing.FontStyle.Bold, GraphicsUnit.Pixel)
-        Dim font11 As New Font("Arial", 8, Drawing.FontStyle.Regular, GraphicsUnit.Pixel)
-        Dim font8 As New Font("Arial", 8, Drawing.FontStyle.Regular, GraphicsUnit.Pixel)
+        Dim titleFont As New Font("Arial", 15, Drawing.FontStyle.Bold, GraphicsUnit.Pixel)
+        Dim textFont As New Font("Arial", 8, Drawing.FontStyle.Regular, GraphicsUnit.Pixel)
 
         Try
             Dim m_Count As Integer = 0
@@ -229,7 +228,7 @@ Public Class HKB_Crawler_Graph_TimeLanded
                     .Series("Series_" & k).XValueType = ChartValueType.Int32
                     .Series("Series_" & k).YValueType = ChartValueType.Int32
                     .Series("Series_" & k).BackGradientStyle = GradientStyle.None
-                    .Series("Series_" & k).Font = font11
+                    .Series("Series_" & k).Font = textFont
                     .Series("Series_" & k).Points.AddXY(monthArray(k), arrSum_TimeOfDay(k))
                     .Series("Series_" & k).Points(0).Name = k.ToString
                     ' Shows the hour on the column, e.g. k = 9 gives "9:00". The axis label is
@@ -250,7 +249,7 @@ Public Class HKB_Crawler_Graph_TimeLanded
                     .Name = "Titles1"
                     .Alignment = Drawing.ContentAlignment.BottomLeft
                     .Text = "Search Engine Visits by Time of Day"
-                    .Font = font16Bold
+                    .Font = titleFont
                     .ForeColor = System.Drawing.ColorTranslator.FromHtml("#FFFFFF")
                 End With
                 .Titles.Add(chartTitle)
@@ -273,12 +272,11 @@ Public Class HKB_Crawler_Graph_TimeLanded
 
         Catch ex As Exception
         Finally
-            font16Bold.Dispose()
-            font11.Dispose()
-            font8.Dispose()
+            titleFont.Dispose()
+            textFont.Dispose()
         End Try
 
-        Return cahrtfilePath_Web
+        Return chartfilePath_Web
     End Function
 
 
