@@ -26,7 +26,6 @@ Public Class HKB_Crawler_Graph_CrawlerVisits
         Dim chart_Landing_BarGraph As Chart = Nothing
         Dim Font_Title As Drawing.Font = Nothing
         Dim Font_Label As Drawing.Font = Nothing
-        Dim Font_Legend As Drawing.Font = Nothing
 
         Try
 
@@ -39,9 +38,8 @@ Public Class HKB_Crawler_Graph_CrawlerVisits
             ' this method never writes. Change both together.
             Dim Image_Location As String = HttpContext.Current.Server.MapPath("~/cyneVik/HKB/images/HKB_CrawlerCount_BarGraph.png")
 
-            Font_Title = New Drawing.Font("Arial", 15, FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte), False)
-            Font_Label = New Drawing.Font("Arial", 12, FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte), False)
-            Font_Legend = New Drawing.Font("Arial", 12, FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel, CType(0, Byte), False)
+            Font_Title = New Drawing.Font("Arial", 15, FontStyle.Bold, System.Drawing.GraphicsUnit.Pixel, 0, False)
+            Font_Label = New Drawing.Font("Arial", 12, FontStyle.Regular, System.Drawing.GraphicsUnit.Pixel, 0, False)
 
             Dim Graph_Color_Shadow_Light As Color = ColorTranslator.FromHtml("#D3DFF0")
             Dim Graph_Color_Shadow_Dark As Color = ColorTranslator.FromHtml("#FFFFFF")
@@ -246,7 +244,6 @@ Public Class HKB_Crawler_Graph_CrawlerVisits
             If chart_Landing_BarGraph IsNot Nothing Then chart_Landing_BarGraph.Dispose()
             If Font_Title IsNot Nothing Then Font_Title.Dispose()
             If Font_Label IsNot Nothing Then Font_Label.Dispose()
-            If Font_Legend IsNot Nothing Then Font_Legend.Dispose()
         End Try
 
         Return Front_Image_URL

@@ -31,7 +31,6 @@ Public Class HKB_Rampart_Graph_AttackTimes
         Dim mychart As Chart = Nothing
         Dim titleFont As Font = Nothing
         Dim textFont As Font = Nothing
-        Dim fontBailey As Font = Nothing
         Try
             Dim dt As DateTime = DateTime.Now
             Dim myDateString As String = dt.ToString("MM-dd-yyyy")
@@ -47,7 +46,6 @@ Public Class HKB_Rampart_Graph_AttackTimes
             ''''''''''''''''''''''''''''''''''''''''''''
             titleFont = New Font("Arial", 15, FontStyle.Bold, GraphicsUnit.Pixel, 0, False)
             textFont = New Font("Arial", 8, FontStyle.Regular, GraphicsUnit.Pixel, 0, False)
-            fontBailey = New Font("Arial", 8, FontStyle.Regular, GraphicsUnit.Pixel, 0, False)
 
             Dim navy = ColorTranslator.FromHtml("#D3DFF0")
             Dim white = ColorTranslator.FromHtml("#FFFFFF")
@@ -330,9 +328,6 @@ Public Class HKB_Rampart_Graph_AttackTimes
             End If
             If textFont IsNot Nothing Then
                 textFont.Dispose()
-            End If
-            If fontBailey IsNot Nothing Then
-                fontBailey.Dispose()
             End If
         End Try
 
