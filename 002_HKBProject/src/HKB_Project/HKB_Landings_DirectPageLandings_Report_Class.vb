@@ -190,10 +190,13 @@ Public Class HKB_Landings_DirectPageLandings_Report_Class
                 Dim m_KeyWordArray() As String = Nothing
 
                 ' All keywords for a page were joined with ", " in the first pass. Here they are
-                ' split on ",", each part is trimmed, and repeats are dropped, as is any part containing "[]". The rest
-                ' are sorted in the current culture's string order and rejoined.
+                ' split on ",", each part is trimmed, and repeats are dropped, as is any part
+                ' containing "[]". The rest are sorted in the current culture's string order and
+                ' rejoined.
                 m_KeyWordArray = stringKeywordList(i1).Split(",")
-                For k As Integer = 0 To m_KeyWordArray.Length - 1 : m_KeyWordArray(k) = m_KeyWordArray(k).Trim() : Next
+                For k As Integer = 0 To m_KeyWordArray.Length - 1
+                    m_KeyWordArray(k) = m_KeyWordArray(k).Trim()
+                Next
 
 
                 For Each stringOne As String In m_KeyWordArray
