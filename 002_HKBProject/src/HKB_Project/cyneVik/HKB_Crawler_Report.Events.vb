@@ -457,25 +457,9 @@ Namespace HKB_Project.cyneVik
                 Dim FolderPath As String = Nothing
 
 #Region "Ensure Logged In"
-                ' Only a session value that exists and is not False counts as logged in. A missing
-                ' value and False both send the user to the login page.
-                If HttpContext.Current.Session("HKB_Login") IsNot Nothing Then
-                    If HttpContext.Current.Session("HKB_Login") = False Then
-                        'Send to Login Page
-                        HttpContext.Current.Response.Redirect("HKB_Login.aspx")
-
-                    Else
-                        ' The folder path comes from the session only after the login check has
-                        ' passed.
-                        FolderPath = HttpContext.Current.Session("HKB_Q1")
-                    End If
-                Else
-                    ' Response.Redirect with one argument ends the response, so nothing below this
-                    ' runs for a user who is not logged in. The relative URL resolves against the
-                    ' folder of the current page.
-                    HttpContext.Current.Response.Redirect("HKB_Login.aspx")
-
-                End If
+                ' The folder path comes from the session after the login check at the top of
+                ' OnLoad has passed.
+                FolderPath = HttpContext.Current.Session("HKB_Q1")
 #End Region
 
 #End Region

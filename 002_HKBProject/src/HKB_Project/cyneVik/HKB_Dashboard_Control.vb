@@ -2199,20 +2199,9 @@ Namespace HKB_Project.cyneVik
 
                 sessionQ1 = Nothing
 
-                ' Only signed in users may view the dashboard
-                If HttpContext.Current.Session("HKB_Login") IsNot Nothing Then
-                    If HttpContext.Current.Session("HKB_Login") = False Then
-                        ' Response.Redirect ends the request, so the queries below never run for a
-                        ' visitor whose flag is False. The relative URL resolves against the
-                        ' current page's folder.
-                        HttpContext.Current.Response.Redirect("HKB_Login.aspx")
-                    Else
-                        sessionQ1 = CStr(HttpContext.Current.Session("HKB_Q1"))
-                    End If
-                Else
-                    ' A session with no HKB_Login value at all is treated as signed out.
-                    HttpContext.Current.Response.Redirect("HKB_Login.aspx")
-                End If
+                ' The visitor is signed in: the check at the top of OnLoad has redirected anyone
+                ' else, and Response.Redirect ends the request.
+                sessionQ1 = CStr(HttpContext.Current.Session("HKB_Q1"))
 
                 landings = New HKB_Landings_Class()
                 totalLandings = landings.get_TotalLanding_Count()

@@ -99,19 +99,8 @@ Namespace HKB_Project.cyneVik
                 Dim page_scripts As ClientScriptManager = Page.ClientScript
                 Dim tp As Type = Me.GetType()
                 Dim q1 As String = Nothing
-                ' A missing session entry and an entry of False both send the user to the login
-                ' page. Redirect ends the response, so nothing below runs for them.
-                If HttpContext.Current.Session("HKB_Login") IsNot Nothing Then
-                    If HttpContext.Current.Session("HKB_Login") = False Then
-                        HttpContext.Current.Response.Redirect("HKB_Login.aspx")
-                    Else
-                        ' q1 is read only for a logged-in session; it stays Nothing on every other
-                        ' path.
-                        q1 = HttpContext.Current.Session("HKB_Q1")
-                    End If
-                Else
-                    HttpContext.Current.Response.Redirect("HKB_Login.aspx")
-                End If
+                ' The login check at the top of OnLoad has passed, so the session is signed in.
+                q1 = HttpContext.Current.Session("HKB_Q1")
 
                 Dim _HKB_Settings As New HKB_Landings_Class()
                 Dim confirm_Forlders_Files As Boolean = False

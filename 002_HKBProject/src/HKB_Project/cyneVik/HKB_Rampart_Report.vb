@@ -2263,23 +2263,11 @@ Namespace HKB_Project.cyneVik
                 HttpContext.Current.Response.Redirect("HKB_Login.aspx")
             End If
 
-            'Check Server Session for Login
+            ' First-load setup
             If (Not Page.IsPostBack) Then
 
-                Dim HKB_Pass As String = Nothing
-                If System.Web.HttpContext.Current.Session("HKB_Login") IsNot Nothing Then
-                    ' Session values are Object, so this comparison is late-bound. A stored value
-                    ' that cannot convert to Boolean throws here.
-                    If System.Web.HttpContext.Current.Session("HKB_Login") = False Then
-                        'Send Browser Back to Enter Page
-                        System.Web.HttpContext.Current.Response.Redirect("HKB_Login.aspx")
-                    Else
-                        HKB_Pass = CStr(System.Web.HttpContext.Current.Session("HKB_Q1"))
-                    End If 'HKB_Login = False
-                Else
-                    'Send Browser Back to Enter Page
-                    System.Web.HttpContext.Current.Response.Redirect("HKB_Login.aspx")
-                End If 'HKB_Login IsNot Nothing
+                ' The login check above has passed, so the session is signed in.
+                Dim HKB_Pass As String = CStr(System.Web.HttpContext.Current.Session("HKB_Q1"))
                 Dim rampartHKB As New HKB_Rampart_Class
                 Dim createReport As Boolean = False
                 createReport = rampartHKB.check_For_FilesAndFolders()
