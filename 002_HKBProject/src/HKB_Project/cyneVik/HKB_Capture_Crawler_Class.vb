@@ -25,9 +25,8 @@ Public Class HKB_Capture_Crawler_Class
         Result = does_CrawlerCount_XML_Exist()
         If (Result = False) Then
 
-            ' The XML files below are all written under "~/App_Data/HKB", which this call does not
-            ' create. That folder must already exist, or each make_ method fails to open its file
-            ' and only logs the error.
+            ' The XML files below are all written under "~/App_Data/HKB", which this call creates
+            ' with the others.
             does_Folders_Exist()
             make_CrawlerCount_XMLFile()
             Result = True
@@ -76,7 +75,8 @@ Public Class HKB_Capture_Crawler_Class
     End Function
 
     ''' <summary>
-    ''' This creates the four folders under "~/cyneVik", parent first. Directory.CreateDirectory
+    ''' This creates the four folders under "~/cyneVik", parent first, then "~/App_Data/HKB", where
+    ''' the crawler files go. Directory.CreateDirectory
     ''' also creates any missing parents, so the order is not required for success. Result is never
     ''' set, so the value returned is False, and the only caller ignores it. Any failure, such as no
     ''' write permission, is logged and also returns False.
@@ -114,10 +114,18 @@ Public Class HKB_Capture_Crawler_Class
                 dInfo4 = Nothing
             End If
 
+            DataRoot = HttpContext.Current.Server.MapPath("~/App_Data/HKB")
+            Dim myFolder5 As DirectoryInfo = New DirectoryInfo(DataRoot)
+            If Not myFolder5.Exists Then
+                Dim dInfo5 As DirectoryInfo = Directory.CreateDirectory(DataRoot)
+                dInfo5 = Nothing
+            End If
+
             myFolder = Nothing
             myFolder2 = Nothing
             myFolder3 = Nothing
             myFolder4 = Nothing
+            myFolder5 = Nothing
 
             Return Result
 
