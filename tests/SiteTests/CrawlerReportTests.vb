@@ -90,7 +90,8 @@ Public Class CrawlerReportTests
             Assert.Contains("Robots.Txt does not exist.", PageText(Click(client, Page, html, "HKB_Crawler_ib_SE_RobotsTxt")))
             Assert.Contains("SiteMap.xml does not exist.", PageText(Click(client, Page, html, "HKB_Crawler_ib_SE_SitemapXml")))
             File.WriteAllText(Path.Combine(site.SiteDir, "sitemap.xml"), "<urlset><url><loc>http://localhost/shop.aspx</loc></url></urlset>")
-            Assert.Contains("http://localhost/shop.aspx", Click(client, Page, html, "HKB_Crawler_ib_SE_SitemapXml"))
+            ' The sitemap's markup shows as text.
+            Assert.Contains("<urlset><url><loc>http://localhost/shop.aspx", PageText(Click(client, Page, html, "HKB_Crawler_ib_SE_SitemapXml")))
         End Using
     End Sub
 End Class

@@ -1730,9 +1730,9 @@ Public Class HKB_Crawlers_Class
         Try
             sr = File.OpenText(sFile)
             result = sr.ReadToEnd()
-            ' Only exact CR LF pairs become <br>. A file with bare LF line ends keeps them, so it
-            ' shows as one line in HTML.
-            result = result.Replace(vbCrLf, "<br>")
+            ' The text is HTML-encoded, then only exact CR LF pairs become <br>. A file with bare LF
+            ' line ends keeps them, so it shows as one line in HTML.
+            result = HttpUtility.HtmlEncode(result).Replace(vbCrLf, "<br>")
         Catch ex As Exception
             Return ex.Message
         End Try
@@ -1754,8 +1754,9 @@ Public Class HKB_Crawlers_Class
         Try
             sr = File.OpenText(sFile)
             result = sr.ReadToEnd()
-            ' Only exact CR LF pairs become <br>. Bare LF line ends are left as they are.
-            result = result.Replace(vbCrLf, "<br>")
+            ' The markup is HTML-encoded so that it shows as text, then only exact CR LF pairs
+            ' become <br>. Bare LF line ends are left as they are.
+            result = HttpUtility.HtmlEncode(result).Replace(vbCrLf, "<br>")
         Catch ex As Exception
             Return ex.Message
         End Try
