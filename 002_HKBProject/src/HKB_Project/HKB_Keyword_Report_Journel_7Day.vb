@@ -69,7 +69,7 @@ Public Class HKB_Keyword_Report_Journel_7Day
     End Function
     ''' <summary>
     ''' Fills kwls from index 0, one element per journal entry in file order, so kwls must be at
-    ''' least as long as the journal. Returns 2 on success and 1 on any failure. Elements filled
+    ''' least as long as the journal. Returns 0 on success and 1 on any failure. Elements filled
     ''' before the failure stay in kwls.
     ''' </summary>
     Public Function create_Keyword_Statistics_Report(ByRef kwls() As structure_Keyword_Journal_7Day, ByVal m_Count As Integer) As Integer
@@ -142,7 +142,7 @@ Public Class HKB_Keyword_Report_Journel_7Day
             If Not m_Reader Is Nothing Then
                 m_Reader = Nothing
             End If
-
+            m_Counter = 0
 
         Catch ex As Exception
             If Not m_Reader Is Nothing Then

@@ -90,7 +90,7 @@ Public Class HKB_Dashboard_Report_Backlinks_1Day
     End Function
 #Region "PopulateMethod"
     ''' <summary>
-    ''' Fills bLs with today's backlink rows, with each landing page cut down to its path. Returns 2
+    ''' Fills bLs with today's backlink rows, with each landing page cut down to its path. Returns 0
     ''' when it completes and 1 on any exception.
     ''' </summary>
     Public Function create_Report_Website_Backlinks(ByRef bLs() As structure_Dashboard_Backlinks_1Day, ByVal p_Count As Integer, ByVal p_DomainName As String) As Integer
@@ -168,6 +168,7 @@ Public Class HKB_Dashboard_Report_Backlinks_1Day
             If Not m_Reader Is Nothing Then
                 m_Reader = Nothing
             End If
+            ex_result = 0
 
         Catch ex As Exception
             If Not m_Reader Is Nothing Then

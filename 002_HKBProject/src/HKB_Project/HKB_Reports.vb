@@ -652,6 +652,8 @@ Public Class HKB_Landings_Backlinks_Report
                 m_XMLStream = Nothing
             End If
 
+            m_Return = 0
+
         Catch ex As Exception
             'ERROR Handler Cleanup -----------------------------------------
             If Not m_XMLStream Is Nothing Then
@@ -668,8 +670,7 @@ Public Class HKB_Landings_Backlinks_Report
 
         End Try
 
-        ' Returns 1 if anything in the try block threw. Otherwise it returns the value m_Return
-        ' started with, 2.
+        ' Returns 1 if anything in the try block threw, and 0 when it completes.
         Return m_Return
 
     End Function 'end of create_Landing_Backlinks
