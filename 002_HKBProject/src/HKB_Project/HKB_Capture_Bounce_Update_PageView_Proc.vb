@@ -8,7 +8,7 @@ Imports System.Web.UI
 Namespace HKB_Project
 ''' <summary>
 ''' Adds one page view per call to the landing page's record in BounceRate.xml. The work runs on a
-''' separate thread.
+''' separate thread, which the request waits for, so the cookie it may write reaches the response.
 ''' </summary>
 Public Class HKB_Capture_Bounce_Update_PageView_Proc
     Private m_DataLocation As String
@@ -49,6 +49,7 @@ Public Class HKB_Capture_Bounce_Update_PageView_Proc
         ' abandoned at shutdown.
         thread_update_Bounce.IsBackground = True
         thread_update_Bounce.Start()
+        thread_update_Bounce.Join()
     End Sub
     ''' <summary>
     ''' Reads the whole file, changes one record in memory, then rewrites the whole file.
