@@ -8,15 +8,15 @@ Namespace HKB_Project
 Public Class HKB_Modal_ProgressIndicator_Template
     Inherits System.Web.UI.WebControls.WebControl
     Implements System.Web.UI.ITemplate
-    Public Shared cs As ClientScriptManager
-    Public Shared rsType As Type
-    Public Shared Modal_Progress_ProgressURL As String
-    Public Shared Modal_Progress_FontColor As String
-    Public Shared Modal_Progress_ZIndex As String
-    Public Shared Modal_Progress_BGColor As String
-    Public Shared Modal_Progress_BorderColor As String
-    Public Shared Modal_Progress_BGImage As String
-    Public Shared rm As ResourceManager
+    Public cs As ClientScriptManager
+    Public rsType As Type
+    Public Modal_Progress_ProgressURL As String
+    Public Modal_Progress_FontColor As String
+    Public Modal_Progress_ZIndex As String
+    Public Modal_Progress_BGColor As String
+    Public Modal_Progress_BorderColor As String
+    Public Modal_Progress_BGImage As String
+    Public rm As ResourceManager
     Public Sub InstantiateIn(container As System.Web.UI.Control) Implements System.Web.UI.ITemplate.InstantiateIn
 
         container.Controls.Clear()

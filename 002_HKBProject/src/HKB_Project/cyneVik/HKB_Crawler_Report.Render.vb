@@ -134,17 +134,17 @@ Namespace HKB_Project.cyneVik
                 ' This points at the panel ID set at 133, so the overlay shows only for that
                 ' panel's async postbacks.
                 .AssociatedUpdatePanelID = updatePanel_HKB_Container.ID
-                ' These are set through the class name, so they are Shared values, not
-                ' per-instance ones. They are assigned before the template is created at 150
-                ' because nothing is passed to it directly.
-                HKB_Modal_ProgressIndicator_Template.cs = my_cs
-                HKB_Modal_ProgressIndicator_Template.rsType = rsType
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_BorderColor = Modal_Progress_BorderColor
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_BGColor = Modal_Progress_BGColor
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_FontColor = Modal_Progress_FontColor
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_ZIndex = Modal_Progress_ZIndex
-                HKB_Modal_ProgressIndicator_Template.rm = rm
-                .ProgressTemplate = New HKB_Modal_ProgressIndicator_Template
+                ' These are set on this control's own template instance, so a page that runs at
+                ' the same time cannot change them.
+                Dim progressTemplate As New HKB_Modal_ProgressIndicator_Template
+                progressTemplate.cs = my_cs
+                progressTemplate.rsType = rsType
+                progressTemplate.Modal_Progress_BorderColor = Modal_Progress_BorderColor
+                progressTemplate.Modal_Progress_BGColor = Modal_Progress_BGColor
+                progressTemplate.Modal_Progress_FontColor = Modal_Progress_FontColor
+                progressTemplate.Modal_Progress_ZIndex = Modal_Progress_ZIndex
+                progressTemplate.rm = rm
+                .ProgressTemplate = progressTemplate
             End With
             Controls.Add(UpdateProgress_Unified)
 

@@ -204,21 +204,21 @@ Namespace HKB_Project.cyneVik
                 ' this must stay the panel's actual ID.
                 .AssociatedUpdatePanelID = updatePanel_HKB_Dashboard_Container.ID
 
-                ' These members are assigned through the type name, so they are Shared. They hold
-                ' one value for the whole application, and every instance of this control
-                ' overwrites them as it initialises.
-                HKB_Modal_ProgressIndicator_Template.cs = clientScriptManager
-                HKB_Modal_ProgressIndicator_Template.rsType = tagResourceClass
+                ' These members belong to this control's own template instance, so no other
+                ' instance of this control overwrites them as it initialises.
+                Dim progressTemplate As New HKB_Modal_ProgressIndicator_Template
+                progressTemplate.cs = clientScriptManager
+                progressTemplate.rsType = tagResourceClass
 
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_BorderColor = Modal_Progress_BorderColor
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_BGColor = Modal_Progress_BGColor
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_FontColor = Modal_Progress_FontColor
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_ZIndex = Modal_Progress_ZIndex
+                progressTemplate.Modal_Progress_BorderColor = Modal_Progress_BorderColor
+                progressTemplate.Modal_Progress_BGColor = Modal_Progress_BGColor
+                progressTemplate.Modal_Progress_FontColor = Modal_Progress_FontColor
+                progressTemplate.Modal_Progress_ZIndex = Modal_Progress_ZIndex
 
                 ' rm is Nothing here when Localization matched none of the three languages.
-                HKB_Modal_ProgressIndicator_Template.rm = rm
+                progressTemplate.rm = rm
 
-                Dim template As ITemplate = New HKB_Modal_ProgressIndicator_Template()
+                Dim template As ITemplate = progressTemplate
                 .ProgressTemplate = template
             End With
 

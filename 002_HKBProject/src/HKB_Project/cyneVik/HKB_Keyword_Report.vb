@@ -250,14 +250,15 @@ Public Class HKB_Keyword_Report
         With UpdateProgress
             .ID = Me.ID + "_UpdateProgress_Unified"
             .AssociatedUpdatePanelID = updatePanel_HKB_Container.ID
-            HKB_Modal_ProgressIndicator_Template.cs = cs
-            HKB_Modal_ProgressIndicator_Template.rsType = ScriptType
-            HKB_Modal_ProgressIndicator_Template.Modal_Progress_BorderColor = Modal_Progress_BorderColor
-            HKB_Modal_ProgressIndicator_Template.Modal_Progress_BGColor = Modal_Progress_BGColor
-            HKB_Modal_ProgressIndicator_Template.Modal_Progress_FontColor = Modal_Progress_FontColor
-            HKB_Modal_ProgressIndicator_Template.Modal_Progress_ZIndex = Modal_Progress_ZIndex
-            HKB_Modal_ProgressIndicator_Template.rm = rm
-            Dim template As ITemplate = New HKB_Modal_ProgressIndicator_Template()
+            Dim progressTemplate As New HKB_Modal_ProgressIndicator_Template
+            progressTemplate.cs = cs
+            progressTemplate.rsType = ScriptType
+            progressTemplate.Modal_Progress_BorderColor = Modal_Progress_BorderColor
+            progressTemplate.Modal_Progress_BGColor = Modal_Progress_BGColor
+            progressTemplate.Modal_Progress_FontColor = Modal_Progress_FontColor
+            progressTemplate.Modal_Progress_ZIndex = Modal_Progress_ZIndex
+            progressTemplate.rm = rm
+            Dim template As ITemplate = progressTemplate
             .ProgressTemplate = template
         End With
         Me.Controls.Add(UpdateProgress)

@@ -107,15 +107,16 @@ Partial Public Class HKB_Landing_Report
         With UPRO_Control_Progress_Generic
             .ID = Me.ID & "_UpdateProgress_Unified"
             .AssociatedUpdatePanelID = updatePanel_HKB_Container.ID
-            ' The template's settings are assigned before it is created, as in OnInit.
-            HKB_Modal_ProgressIndicator_Template.cs = cs
-            HKB_Modal_ProgressIndicator_Template.rsType = rsType
-            HKB_Modal_ProgressIndicator_Template.Modal_Progress_BorderColor = Modal_Progress_BorderColor
-            HKB_Modal_ProgressIndicator_Template.Modal_Progress_BGColor = Modal_Progress_BGColor
-            HKB_Modal_ProgressIndicator_Template.Modal_Progress_FontColor = Modal_Progress_FontColor
-            HKB_Modal_ProgressIndicator_Template.Modal_Progress_ZIndex = Modal_Progress_ZIndex
-            HKB_Modal_ProgressIndicator_Template.rm = rm
-            .ProgressTemplate = New HKB_Modal_ProgressIndicator_Template()
+            ' The template's settings are set on its own instance, as in OnInit.
+            Dim progressTemplate As New HKB_Modal_ProgressIndicator_Template
+            progressTemplate.cs = cs
+            progressTemplate.rsType = rsType
+            progressTemplate.Modal_Progress_BorderColor = Modal_Progress_BorderColor
+            progressTemplate.Modal_Progress_BGColor = Modal_Progress_BGColor
+            progressTemplate.Modal_Progress_FontColor = Modal_Progress_FontColor
+            progressTemplate.Modal_Progress_ZIndex = Modal_Progress_ZIndex
+            progressTemplate.rm = rm
+            .ProgressTemplate = progressTemplate
         End With
         Me.Controls.Add(UPRO_Control_Progress_Generic)
 
@@ -271,17 +272,17 @@ Partial Public Class HKB_Landing_Report
         With UPRO_Control_Progress_Generic
             .ID = Me.ID & "_UpdateProgress_Unified"
             .AssociatedUpdatePanelID = updatePanel_HKB_Container.ID
-            ' These members are set through the class name, so they are shared rather than per
-            ' instance. They must be assigned before the template is created below, and they hold
-            ' the last values set by any instance.
-            HKB_Modal_ProgressIndicator_Template.cs = cs
-            HKB_Modal_ProgressIndicator_Template.rsType = rsType
-            HKB_Modal_ProgressIndicator_Template.Modal_Progress_BorderColor = Modal_Progress_BorderColor
-            HKB_Modal_ProgressIndicator_Template.Modal_Progress_BGColor = Modal_Progress_BGColor
-            HKB_Modal_ProgressIndicator_Template.Modal_Progress_FontColor = Modal_Progress_FontColor
-            HKB_Modal_ProgressIndicator_Template.Modal_Progress_ZIndex = Modal_Progress_ZIndex
-            HKB_Modal_ProgressIndicator_Template.rm = rm
-            .ProgressTemplate = New HKB_Modal_ProgressIndicator_Template()
+            ' These members are set on this control's own template instance, so they hold this
+            ' control's values whatever other pages run at the same time.
+            Dim progressTemplate As New HKB_Modal_ProgressIndicator_Template
+            progressTemplate.cs = cs
+            progressTemplate.rsType = rsType
+            progressTemplate.Modal_Progress_BorderColor = Modal_Progress_BorderColor
+            progressTemplate.Modal_Progress_BGColor = Modal_Progress_BGColor
+            progressTemplate.Modal_Progress_FontColor = Modal_Progress_FontColor
+            progressTemplate.Modal_Progress_ZIndex = Modal_Progress_ZIndex
+            progressTemplate.rm = rm
+            .ProgressTemplate = progressTemplate
         End With
         Me.Controls.Add(UPRO_Control_Progress_Generic)
 

@@ -556,21 +556,20 @@ Namespace HKB_Project.cyneVik
 
                 Dim template As ITemplate
 
-                ' These members are assigned through the type name, so they are shared by every
-                ' instance of the progress template rather than held per control. Each control
-                ' that runs OnInit overwrites whatever the previous one left, and all of them are
-                ' set here, before the template is created on the next lines.
-                HKB_Modal_ProgressIndicator_Template.cs = cs          'set script object
-                HKB_Modal_ProgressIndicator_Template.rsType = cstype  'set script type
+                ' These members are held by this control's own progress template, so another
+                ' control that runs OnInit does not overwrite them.
+                Dim progressTemplate As New HKB_Modal_ProgressIndicator_Template
+                progressTemplate.cs = cs          'set script object
+                progressTemplate.rsType = cstype  'set script type
 
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_BorderColor = Modal_Progress_BorderColor
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_BGColor = Modal_Progress_BGColor
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_FontColor = Modal_Progress_FontColor
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_ZIndex = Modal_Progress_ZIndex
+                progressTemplate.Modal_Progress_BorderColor = Modal_Progress_BorderColor
+                progressTemplate.Modal_Progress_BGColor = Modal_Progress_BGColor
+                progressTemplate.Modal_Progress_FontColor = Modal_Progress_FontColor
+                progressTemplate.Modal_Progress_ZIndex = Modal_Progress_ZIndex
 
-                HKB_Modal_ProgressIndicator_Template.rm = rm ' set the resource manager
+                progressTemplate.rm = rm ' set the resource manager
 
-                template = New HKB_Modal_ProgressIndicator_Template()
+                template = progressTemplate
                 .ProgressTemplate = template
             End With
             Me.Controls.Add(updateProgress)

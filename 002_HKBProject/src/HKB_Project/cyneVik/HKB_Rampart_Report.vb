@@ -179,17 +179,18 @@ Namespace HKB_Project.cyneVik
             With updateProgress_Unified
                 .ID = Me.ID & "_UpdateProgress_Unified"
                 .AssociatedUpdatePanelID = updatePanel_HKB_Container.ID
-                ' These members are set through the template's type name, not through an instance,
-                ' and must be assigned before ProgressTemplate is set. rm is only filled at this
-                ' point because the localization Select above has already run.
-                HKB_Modal_ProgressIndicator_Template.cs = page_One
-                HKB_Modal_ProgressIndicator_Template.rsType = WebControl_Type
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_BorderColor = Me.Modal_Progress_BorderColor
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_BGColor = Me.Modal_Progress_BGColor
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_FontColor = Me.Modal_Progress_FontColor
-                HKB_Modal_ProgressIndicator_Template.Modal_Progress_ZIndex = Me.Modal_Progress_ZIndex
-                HKB_Modal_ProgressIndicator_Template.rm = Me.rm
-                .ProgressTemplate = New HKB_Modal_ProgressIndicator_Template
+                ' These members are set on the template's own instance before ProgressTemplate is
+                ' set. rm is only filled at this point because the localization Select above has
+                ' already run.
+                Dim progressTemplate As New HKB_Modal_ProgressIndicator_Template
+                progressTemplate.cs = page_One
+                progressTemplate.rsType = WebControl_Type
+                progressTemplate.Modal_Progress_BorderColor = Me.Modal_Progress_BorderColor
+                progressTemplate.Modal_Progress_BGColor = Me.Modal_Progress_BGColor
+                progressTemplate.Modal_Progress_FontColor = Me.Modal_Progress_FontColor
+                progressTemplate.Modal_Progress_ZIndex = Me.Modal_Progress_ZIndex
+                progressTemplate.rm = Me.rm
+                .ProgressTemplate = progressTemplate
             End With
             Me.Controls.Add(updateProgress_Unified)
 
