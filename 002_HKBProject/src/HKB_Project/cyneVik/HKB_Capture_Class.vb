@@ -1158,7 +1158,7 @@ Public Class HKB_Capture_Class
         Dim m_name As String
         ' This pattern reads '/'-separated path segments, not query pairs, so the query example in
         ' ExtractKeyWords_About does not apply here.
-        Dim m_pattern As String = "[/](?<name>[^/]+) /(?<value>[^/]+)"
+        Dim m_pattern As String = "[/](?<name>[^/]+)/(?<value>[^/]+)"
         Dim m_matches As MatchCollection = Regex.Matches(m_ReturnkeyWords, m_pattern)
         m_name = Nothing
         Dim m_JournelProc As HKB_Capture_Add_LandingJournal_Element_Proc
