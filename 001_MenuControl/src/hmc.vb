@@ -370,11 +370,10 @@ Public Class hmc
                     ' blank URL counts as unset here.
                     If MenuItem_Image_Url = Nothing Then
                     Else
-                        ' The tilde is removed because this value is written into a CSS background
-                        ' image as it stands, not resolved against the application root.
-                        ' "~/img/bar.png" becomes "/img/bar.png", which is a path from the site
-                        ' root.
-                        MenuItem_Image_Url = MenuItem_Image_Url.Replace("~", "")
+                        ' The URL is resolved here because this value is written into a CSS
+                        ' background image as it stands. "~/img/bar.png" becomes "/img/bar.png" at
+                        ' the site root, or "/app/img/bar.png" in an application at "/app".
+                        MenuItem_Image_Url = ResolveUrl(MenuItem_Image_Url)
                         .Style.Add(HtmlTextWriterStyle.BackgroundImage, MenuItem_Image_Url)
                         .Style.Add("background-repeat", "no-repeat")
                         .Style.Add("background-position", "center")
@@ -743,9 +742,9 @@ Public Class hmc
                             ' text label. The = Nothing checks above treat an empty string as
                             ' unset.
                             If GroupItem_Image_Url IsNot Nothing Then
-                                ' The tilde is stripped as for top-level images, so "~/img/a.png"
-                                ' becomes "/img/a.png".
-                                GroupItem_Image_Url = GroupItem_Image_Url.Replace("~", "")
+                                ' The URL is resolved as for top-level images, so "~/img/a.png"
+                                ' becomes "/img/a.png" at the site root.
+                                GroupItem_Image_Url = ResolveUrl(GroupItem_Image_Url)
                                 Dim GroupItem_Image As New Image
                                 GroupItem_Image.ImageUrl = GroupItem_Image_Url
                                 GroupItem_Hyperlink.Controls.Add(GroupItem_Image)

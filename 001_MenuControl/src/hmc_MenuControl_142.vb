@@ -556,13 +556,13 @@ Public Class hmc_MenuControl_142
                                 menuRollOverImage.ImageAlign = ImageAlign.Middle
                                 If rollOver_ImageUrl <> "" Then
                                     ' The script sets the image source directly, and "~" is
-                                    ' resolved only for server-side URLs, so it is stripped first.
-                                    ' For example, "~/img/a.png" becomes "/img/a.png", a site-root
-                                    ' path.
-                                    menuRollOverImage.Attributes.Add("onmouseover", "hmc_SwapImage_JQuery('" & Me.ID & "_hmcROI" & menuCount.ToString & "', '" & rollOver_ImageUrl.Replace("~", "") & "');")
+                                    ' resolved only for server-side URLs, so it is resolved here.
+                                    ' For example, "~/img/a.png" becomes "/img/a.png" at the site
+                                    ' root.
+                                    menuRollOverImage.Attributes.Add("onmouseover", "hmc_SwapImage_JQuery('" & Me.ID & "_hmcROI" & menuCount.ToString & "', '" & ResolveUrl(rollOver_ImageUrl) & "');")
                                 End If
                                 If image_Url <> "" Then
-                                    menuRollOverImage.Attributes.Add("onmouseout", "hmc_RestoreImage_JQuery('" & Me.ID & "_hmcROI" & menuCount.ToString & "', '" & image_Url.Replace("~", "") & "');")
+                                    menuRollOverImage.Attributes.Add("onmouseout", "hmc_RestoreImage_JQuery('" & Me.ID & "_hmcROI" & menuCount.ToString & "', '" & ResolveUrl(image_Url) & "');")
                                 End If
                                 ' Once the link has a child control, that child renders in place
                                 ' of the link's Text. The label value then shows only as the
@@ -829,7 +829,7 @@ Public Class hmc_MenuControl_142
 
                                 ' ------------------ Continue setup for Cell to contain Button Image.
                                 If group_item_Image_Url IsNot Nothing Then
-                                    group_item_Image_Url = group_item_Image_Url.Replace("~", "")
+                                    group_item_Image_Url = ResolveUrl(group_item_Image_Url)
                                     Dim hmc_gt_mi_image As New Image
                                     hmc_gt_mi_image.ImageUrl = group_item_Image_Url
                                     groupLink.Controls.Add(hmc_gt_mi_image)
@@ -1251,7 +1251,7 @@ Public Class hmc_MenuControl_142
                                 .ImageUrl = image_Url
                                 .ImageAlign = ImageAlign.Middle
                                 If rollOver_ImageUrl <> "" Then
-                                    ' The preview uses the same "~" stripping and "_hmcROI<n>" id
+                                    ' The preview strips "~" and uses the same "_hmcROI<n>" id
                                     ' as the runtime rollover image.
                                     .Attributes.Add("onmouseover", "hmcSwapImage('" & Me.ID & "_hmcROI" & menuCount.ToString & "', '" & rollOver_ImageUrl.Replace("~", "") & "');")
                                 End If

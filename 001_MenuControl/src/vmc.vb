@@ -306,8 +306,8 @@ Public Class vmc
 
                 If Me.BackgroundImage_Url IsNot String.Empty Then
 
-                    ' Strip "~" from the URL
-                    Me.BackgroundImage_Url = Me.BackgroundImage_Url.Replace("~", "")
+                    ' Resolve "~" in the URL
+                    Me.BackgroundImage_Url = ResolveUrl(Me.BackgroundImage_Url)
                     .Style.Add(HtmlTextWriterStyle.BackgroundImage, Me.BackgroundImage_Url)
                     .Style.Add("background-repeat", "no-repeat")
                     .Style.Add("background-position", "bottom")
@@ -399,7 +399,7 @@ Public Class vmc
                     .Style.Add(HtmlTextWriterStyle.TextAlign, strTextHorizontalAlignment.ToString())
                     ' Add the item background image
                     If strMenuItem_Image_Url <> "" Then
-                        strMenuItem_Image_Url = strMenuItem_Image_Url.Replace("~", "")
+                        strMenuItem_Image_Url = ResolveUrl(strMenuItem_Image_Url)
                         .Style.Add(HtmlTextWriterStyle.BackgroundImage, strMenuItem_Image_Url)
                     End If
 
@@ -728,8 +728,8 @@ Public Class vmc
                             ' Add the Menu Item Sub Item Icon image ( If applicable ) 
                             If strGroupItem_Image_Url IsNot Nothing Then
 
-                                ' Strip "~" from the URL
-                                strGroupItem_Image_Url = strGroupItem_Image_Url.Replace("~", "")
+                                ' Resolve "~" in the URL
+                                strGroupItem_Image_Url = ResolveUrl(strGroupItem_Image_Url)
 
                                 ' Create the Image Control
                                 Dim imgGroupItemImage As New Image

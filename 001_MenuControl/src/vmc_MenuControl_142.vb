@@ -681,16 +681,16 @@ Public Class vmc_MenuControl_142
 
                                 If mi_MenuItem_RollOver_ImageUrl <> "" Then
                                     ' These URLs go straight into script text, which ASP.NET
-                                    ' does not resolve, so "~" is dropped: "~/img/on.png"
-                                    ' becomes "/img/on.png", a path from the site root. The
+                                    ' does not resolve, so it is resolved here: "~/img/on.png"
+                                    ' becomes "/img/on.png" at the site root. The
                                     ' swap is wired only when a rollover image is set.
-                                    .Attributes.Add("onmouseover", "vmcSwapImage('" + Me.ID + "_vmcROI" + PhysicalMenuItemCount.ToString + "', '" + mi_MenuItem_RollOver_ImageUrl.Replace("~", "") + "');")
+                                    .Attributes.Add("onmouseover", "vmcSwapImage('" + Me.ID + "_vmcROI" + PhysicalMenuItemCount.ToString + "', '" + ResolveUrl(mi_MenuItem_RollOver_ImageUrl) + "');")
                                 End If
 
                                 ' The restore handler is attached only when a normal image
                                 ' path is set, since that path is what it passes back.
                                 If mi_MenuItem_Image_Url <> "" Then
-                                    .Attributes.Add("onmouseout", "vmcRestoreImage('" + Me.ID + "_vmcROI" + PhysicalMenuItemCount.ToString + "', '" + mi_MenuItem_Image_Url.Replace("~", "") + "');")
+                                    .Attributes.Add("onmouseout", "vmcRestoreImage('" + Me.ID + "_vmcROI" + PhysicalMenuItemCount.ToString + "', '" + ResolveUrl(mi_MenuItem_Image_Url) + "');")
                                 End If
                             End With
 
@@ -993,9 +993,9 @@ Public Class vmc_MenuControl_142
                             End If
 
                             ' Only Nothing selects the text label below. Any other value has
-                            ' "~" removed and is shown as an image inside the link.
+                            ' "~" resolved and is shown as an image inside the link.
                             If Group_Image_Url IsNot Nothing Then
-                                Group_Image_Url = Group_Image_Url.Replace("~", "")
+                                Group_Image_Url = ResolveUrl(Group_Image_Url)
                                 Dim GroupRollOverButton As New Web.UI.WebControls.Image
                                 GroupRollOverButton.ImageUrl = Group_Image_Url
                                 GroupRollOverButton.AlternateText = "image button"
